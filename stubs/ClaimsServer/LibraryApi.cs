@@ -68,7 +68,7 @@ namespace ClaimsServer
             form = request;
             string process = request["processName"];
             reply = new DataSet(process);
-            Table("ShoriKekkaJouhou", "KekkaCode", "MessageID", "Message");
+            Table("ShoriKekkaJouhou", "KekkaCode", "MessageID", "MessageNaiyou");
             try
             {
                 if (!NoLogin.Contains(process))

@@ -9,7 +9,7 @@
 // (the library's ProcessName member name), userId and password where the process needs a login,
 // and the request data's own keys. Reply: text/xml, a DataSet's XML with its schema, whose tables
 // and columns carry the names of the library's typed DataSets; ShoriKekkaJouhou (KekkaCode "0001"
-// success, "0002" user error such as a failed login, "0003" function error; MessageID; Message).
+// success, "0002" user error such as a failed login, "0003" function error; MessageID; MessageNaiyou).
 // A file named "maintenance" in the data folder makes every request answer 503.
 using System;
 using System.Collections.Generic;
