@@ -25,11 +25,11 @@ Friend Class FileUtil
         '空き容量が100MB未満の場合
         If objRoot.IsReady Then
             If objRoot.AvailableFreeSpace < 100 * 1024 * 1024 Then
-                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1001E), isCheckFreeSpace:=False)
+                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1001E), addSystemErrorMessage:=False)
             End If
         Else
             'ドライブが正しくない場合
-            Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1001E), isCheckFreeSpace:=False)
+            Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1001E), addSystemErrorMessage:=False)
         End If
 
     End Sub

@@ -49,7 +49,7 @@ Namespace LogicClass
                 ' Any exception raised inside the Try block, whether from validation, the request
                 ' or result setting, becomes an Error result with S1DSM0001E. The caller gets a
                 ' result instead of an exception.
-                result.result = Result.Error
+                result.result = [Enum].Result.Error
                 result.messageId = MessageID.S1DSM0001E.ToString
                 result.message = ErrorUtil.CallOutput(ex)
             Finally
@@ -136,7 +136,7 @@ Namespace LogicClass
                 setResultUtil.SetResponseDataToResultClass(ProcessName.OshiraseKidokuJouhouKoushin, response, result)
 
             Catch ex As Exception
-                result.result = Result.Error
+                result.result = [Enum].Result.Error
                 result.messageId = MessageID.S1DSM0001E.ToString
                 result.message = ErrorUtil.CallOutput(ex)
             Finally
@@ -246,7 +246,7 @@ Namespace LogicClass
                 setResultUtil.SetResponseDataToResultClass(ProcessName.OshiraseTempuFileDownload, response, result)
 
             Catch ex As Exception
-                result.result = Result.Error
+                result.result = [Enum].Result.Error
                 result.messageId = MessageID.S1DSM0001E.ToString
                 result.message = ErrorUtil.CallOutput(ex)
             Finally

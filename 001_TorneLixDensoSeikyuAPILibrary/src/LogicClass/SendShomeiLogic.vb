@@ -998,7 +998,7 @@ Public Class SendShomeiLogic
             ' A non-zero count is True, so rows with no item definitions are skipped without
             ' error.
             If row.Count Then
-                For Each data In row
+                For Each data As SeikyuInfoDefinitionDataSet.KomokuDefRow In row
                     Dim hissu As String = data.Hissu
                     Dim keishiki As String = data.Keishiki
 
