@@ -44,9 +44,10 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Selecting the matching top-level node raises AfterSelect, and ExpandAll raises AfterExpand,
-    ''' which sets this combo again.
+    ''' which sets this combo again. Mono raises only SelectedIndexChanged when an item is picked,
+    ''' so both events are handled.
     ''' </summary>
-    Private Sub cmbJigyosyoCd_TextChanged(sender As Object, e As EventArgs) Handles cmbJigyosyoCd.TextChanged
+    Private Sub cmbJigyosyoCd_TextChanged(sender As Object, e As EventArgs) Handles cmbJigyosyoCd.TextChanged, cmbJigyosyoCd.SelectedIndexChanged
         Me.tvJigyosyo.CollapseAll()
         For Each item As TreeNode In GetAllNodes(tvJigyosyo.Nodes)
             If item.Level = 0 Then

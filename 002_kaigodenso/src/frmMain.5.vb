@@ -9,7 +9,6 @@ Partial Public Class frmMain
 
 #Region "フィールド"
 
-    Public Property clsSQLite As SQLite
 
 #End Region
 

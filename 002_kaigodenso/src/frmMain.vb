@@ -5,8 +5,6 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
 #Region "フィールド定義"
-    Private Property FindLoginIdFlg As Boolean = False
-    Private Property FindJigyoshoBangoFlg As Boolean = False
 
     ''' <summary>
     ''' This field is Shared, so one value serves every frmMain instance.

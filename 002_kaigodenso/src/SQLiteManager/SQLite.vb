@@ -28,16 +28,18 @@ Public Class SQLite
         Return _sqlite
     End Function
 
-    Friend Function ExecuteQuery(strSql As String) As DataTable
+    Friend Function ExecuteQuery(strSql As String, ParamArray parameters() As SQLiteParameter) As DataTable
         Try
             Dim dt As New DataTable
             Dim da As SQLiteDataAdapter
             Dim cmd As SQLiteCommand = _conn.CreateCommand
 
             cmd.CommandText = strSql
+            cmd.Parameters.AddRange(parameters)
 
             Dim dr As SQLiteDataReader = cmd.ExecuteReader
             da = New SQLiteDataAdapter(strSql, _conn.ConnectionString)
+            da.SelectCommand.Parameters.AddRange(parameters)
             da.Fill(dt)
             Return dt
         Catch ex As SQLiteException
@@ -51,7 +53,7 @@ Public Class SQLite
     ''' Returns -1 without running anything when the connection is not open. SQLite errors come back
     ''' as a plain Exception carrying only the message.
     ''' </summary>
-    Friend Function ExecuteNonQuery(strSql As String) As Integer
+    Friend Function ExecuteNonQuery(strSql As String, ParamArray parameters() As SQLiteParameter) As Integer
         Dim rowCount As Integer = -1
         Try
             If Not (_conn.State = ConnectionState.Open) Then
@@ -59,6 +61,7 @@ Public Class SQLite
             End If
             Dim cmd As SQLiteCommand = _conn.CreateCommand
             cmd.CommandText = strSql
+            cmd.Parameters.AddRange(parameters)
             rowCount = cmd.ExecuteNonQuery()
         Catch ex As SQLiteException
             Throw New Exception(ex.Message)
