@@ -326,9 +326,9 @@ Friend Class SetResultUtil
                     seikyu.formErrorMessageId = seikyuuInfo.ToutatsuErrorMessageID
                 End If
                 If String.IsNullOrEmpty(seikyuuInfo.ToutatsuErrorMessage) = False Then
-                    ' A literal "¥n" sequence in the server message becomes a CR LF line
+                    ' A literal "\n" sequence in the server message becomes a CR LF line
                     ' break.
-                    seikyu.formErrorMessage = seikyuuInfo.ToutatsuErrorMessage.Replace("¥n", vbCrLf)
+                    seikyu.formErrorMessage = seikyuuInfo.ToutatsuErrorMessage.Replace("\n", vbCrLf)
                 End If
                 '処理対象請求情報一覧作成
                 seikyuInfoList.Add(seikyu)

@@ -176,7 +176,7 @@ Friend Class XmlUtil
         Try
 
             Dim rm As New RijndaelManaged
-            Dim key() As Byte = Encoding.UTF8.GetBytes("YOUR_ENCRYPTION_KEY")
+            Dim key() As Byte = Encoding.UTF8.GetBytes("SKAUUIMRKTS")
             rm.Key = ResizeBytesArray(key, rm.Key.Length)
             rm.IV = ResizeBytesArray(key, rm.IV.Length)
             Using fs As New FileStream(astrFilePath, FileMode.Open, FileAccess.Read)
@@ -221,7 +221,7 @@ Friend Class XmlUtil
         Try
 
             Dim rm As New RijndaelManaged
-            Dim key() As Byte = Encoding.UTF8.GetBytes("YOUR_ENCRYPTION_KEY")
+            Dim key() As Byte = Encoding.UTF8.GetBytes("SKAUUIMRKTS")
             rm.Key = ResizeBytesArray(key, rm.Key.Length)
             rm.IV = ResizeBytesArray(key, rm.IV.Length)
             Using fs As New FileStream(astrFilePath, FileMode.Open, FileAccess.Read)
@@ -353,7 +353,7 @@ Friend Class XmlUtil
             End If
 
             Dim rm As New RijndaelManaged
-            Dim key() As Byte = Encoding.UTF8.GetBytes("YOUR_ENCRYPTION_KEY")
+            Dim key() As Byte = Encoding.UTF8.GetBytes("SKAUUIMRKTS")
             rm.Key = ResizeBytesArray(key, rm.Key.Length)
             rm.IV = ResizeBytesArray(key, rm.IV.Length)
             Using fs As New FileStream(astrFilePath, FileMode.Create, FileAccess.Write)
