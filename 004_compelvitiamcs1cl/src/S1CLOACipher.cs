@@ -1,5 +1,4 @@
 using System;
-using S1CLCommon;
 using System.Xml;
 using PelvitiaFFST.ESig;
 using System.IO;

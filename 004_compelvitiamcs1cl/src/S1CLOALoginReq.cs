@@ -1,5 +1,4 @@
 using System;
-using S1CLCommon;
 using System.Net;
 using System.Collections;
 

@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 using System.Net;
-using S1CLCommon;
 
 namespace com.pelvitia.mc.s1.cl
 {

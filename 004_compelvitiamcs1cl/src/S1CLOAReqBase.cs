@@ -1,5 +1,4 @@
 using System;
-using S1CLCommon;
 using System.Text;
 using System.Net;
 using System.IO;

@@ -1,5 +1,5 @@
 using System;
-using FujitsuFFST.ESig;
+using PelvitiaFFST.ESig;
 
 namespace com.pelvitia.mc.s1.cl
 {

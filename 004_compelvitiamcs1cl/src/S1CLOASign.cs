@@ -2,7 +2,7 @@ using System;
 using System.Collections.Specialized;
 using System.Collections;
 using System.Xml;
-using FujitsuFFST.ESig;
+using PelvitiaFFST.ESig;
 using System.Security.Cryptography.X509Certificates;
 using System.IO;
 using System.Text.RegularExpressions;

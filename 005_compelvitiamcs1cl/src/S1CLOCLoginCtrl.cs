@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using com.pelvitia.mc.s1.cm.io;
 using com.pelvitia.mc.s1.cl;
 
 namespace com.pelvitia.mc.s1.cl

@@ -4,8 +4,8 @@ using System.IO;
 using System.IO.Compression;
 using System.Reflection;
 using System.Windows.Forms;
-using S1CLCommon;
 using Ionic.Zip;
+using ZipFile = Ionic.Zip.ZipFile;
 
 namespace com.pelvitia.mc.s1.cl
 {

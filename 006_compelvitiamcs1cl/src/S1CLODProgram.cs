@@ -84,7 +84,7 @@ namespace com.pelvitia.mc.s1.cl {
                         S1CLCMLog.Level = S1CLCMLog.LOG_LEVEL.ERROR;
                         break;
                     case 2:
-                        S1CLCMLog.Level = S1CLCMLog.LOG_LEVEL.WARN;
+                        S1CLCMLog.Level = S1CLCMLog.LOG_LEVEL.WARNING;
                         break;
                     case 3:
                         S1CLCMLog.Level = S1CLCMLog.LOG_LEVEL.INFO;
@@ -99,7 +99,7 @@ namespace com.pelvitia.mc.s1.cl {
                 }
             } catch (Exception) {
                 // 設定ファイル読めない/書かれていない のでログ出さない
-                S1CLCMLog.Level = S1CLCMLog.LOG_LEVEL.OFF;
+                S1CLCMLog.Level = S1CLCMLog.LOG_LEVEL.NONE;
             }
             S1CLCMLog.trace(className, methodName, 0, "ENTER");
 
