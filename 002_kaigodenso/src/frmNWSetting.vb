@@ -215,10 +215,11 @@ Public Class frmNWSetting
         MyLogger.Info("[setUserProxySet] START")
         Try
             ' プロキシ設定ファイルのパスを取得
-            Dim dirPath As String = "AppData\Roaming\S1CLOfficeClient\kaigo"
+            Dim dirPath As String = "S1CLOfficeClient\kaigo"
             Dim proxystg As String = "app.config"
-            Dim profile_path As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
-            ' This points to a per-user file under the roaming profile, e.g.
+            Dim profile_path As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+            ' This points to the per-user file that the library and the client keep under the
+            ' roaming ApplicationData folder, e.g.
             ' C:\Users\name\AppData\Roaming\S1CLOfficeClient\kaigo\app.config.
             Dim proxyPath As String = Path.Combine(profile_path, dirPath, proxystg)
 
