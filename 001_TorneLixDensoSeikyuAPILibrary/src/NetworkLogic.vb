@@ -1,3 +1,8 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text
+Imports System.Windows.Forms
+
 Namespace Common
 
     ''' <summary>
@@ -27,6 +32,11 @@ Namespace Common
 
         End Class
 
+        ''' <summary>
+        ''' プロキシ認証画面で入力された認証情報(プロセス内で保持)
+        ''' </summary>
+        Private Shared proxyCredential As NetworkCredential = Nothing
+
         Private Sub New()
         End Sub
 
@@ -55,8 +65,142 @@ Namespace Common
         ''' <param name="renkeiDelegate">ユーザ確定後、送信前に連携データを編集する処理(Nothing可)</param>
         ''' <param name="timeout">タイムアウト(ms)</param>
         Friend Shared Function CallSendShoriJoho(ByVal process As ProcessName, ByVal renkeiData As Dictionary(Of String, String), ByVal userId As String, ByVal requiredLoginFlag As Boolean, ByVal userIdDisableFlag As Boolean, ByVal renkeiDelegate As RenkeiDataDelegate, ByVal timeout As Integer) As Response
-            ' The body comes with issue 5 (the server exchange).
-            Throw New NotImplementedException()
+            Dim response As New Response
+            Dim password As String = Nothing
+            If renkeiData Is Nothing Then
+                renkeiData = New Dictionary(Of String, String)
+            End If
+
+            'パスワード：サイレントモード → セッション → ログイン画面
+            If requiredLoginFlag Then
+                Dim session As SessionInfo = SessionManager.GetSession(userId)
+                If SilentModeManager.silentModeFlag Then
+                    password = SilentModeManager.password
+                ElseIf session IsNot Nothing Then
+                    password = session.password
+                Else
+                    Using loginForm As New LoginForm
+                        loginForm.SendURL = ConstNetwork.URL
+                        loginForm.UserId = userId
+                        loginForm.ReadOnlyUserId = userIdDisableFlag AndAlso Not String.IsNullOrEmpty(userId)
+                        loginForm.SetFocus()
+                        If loginForm.ShowDialog() <> DialogResult.OK Then
+                            response.CancelFlag = True
+                            Return response
+                        End If
+                        userId = loginForm.UserId
+                        password = loginForm.Password
+                    End Using
+                End If
+            End If
+            response.UserId = If(userId, String.Empty)
+
+            'プロキシ認証
+            Dim proxy As IWebProxy = WebRequest.DefaultWebProxy
+            If Not SetProxyCredential(proxy) Then
+                response.CancelFlag = True
+                Return response
+            End If
+
+            If renkeiDelegate IsNot Nothing Then
+                renkeiDelegate(renkeiData, response.UserId)
+            End If
+
+            '送信データ：処理名、ログイン情報、連携データ
+            Dim fields As New List(Of String) From {"processName=" & process.ToString}
+            If requiredLoginFlag Then
+                fields.Add("userId=" & Uri.EscapeDataString(response.UserId))
+                fields.Add("password=" & Uri.EscapeDataString(If(password, String.Empty)))
+            End If
+            For Each pair As KeyValuePair(Of String, String) In renkeiData
+                fields.Add(Uri.EscapeDataString(pair.Key) & "=" & Uri.EscapeDataString(pair.Value))
+            Next
+            Dim body As Byte() = Encoding.UTF8.GetBytes(String.Join("&", fields))
+
+            Try
+                Dim request As HttpWebRequest = CType(WebRequest.Create(ConstNetwork.URL), HttpWebRequest)
+                request.Method = "POST"
+                request.ContentType = "application/x-www-form-urlencoded; charset=utf-8"
+                request.ContentLength = body.Length
+                request.Timeout = timeout
+                request.ReadWriteTimeout = timeout
+                request.Proxy = proxy
+                Using stream As Stream = request.GetRequestStream()
+                    stream.Write(body, 0, body.Length)
+                End Using
+                Using webResponse As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
+                    Dim contentType As String = If(webResponse.ContentType, String.Empty)
+                    If Not (contentType.StartsWith("text/xml") OrElse contentType.StartsWith("application/xml")) Then
+                        Return ErrorResponse(response, MessageID.ContentType, contentType)
+                    End If
+                    response.DataSet = New DataSet
+                    response.DataSet.ReadXml(webResponse.GetResponseStream())
+                End Using
+            Catch ex As WebException When ex.Status = WebExceptionStatus.ProtocolError
+                Dim statusCode As HttpStatusCode = CType(ex.Response, HttpWebResponse).StatusCode
+                If statusCode = HttpStatusCode.ProxyAuthenticationRequired Then
+                    proxyCredential = Nothing
+                End If
+                Return ErrorResponse(response, MessageID.S1DSM2002E, CInt(statusCode).ToString)
+            Catch ex As WebException When ex.Status = WebExceptionStatus.Timeout
+                Return ErrorResponse(response, MessageID.S1ACM0001E, LabeledEnumAttribute.GetLabel(process))
+            Catch ex As WebException
+                Return ErrorResponse(response, MessageID.S1DSM2001E, LabeledEnumAttribute.GetLabel(process))
+            End Try
+
+            'ログイン結果：利用者エラー(0002)はログイン失敗としてセッションを破棄する
+            If requiredLoginFlag Then
+                If response.DataSet.Tables("ShoriKekkaJouhou").Rows(0)("KekkaCode").ToString = "0002" Then
+                    SessionManager.ClearSession(response.UserId)
+                Else
+                    SessionManager.CreateSession(response.UserId, password)
+                End If
+            End If
+
+            Return response
+        End Function
+
+        ''' <summary>
+        ''' 署名ツールの設定(proxyAuth)がプロキシ認証ありの場合、プロキシに認証情報を設定する。
+        ''' サイレントモードの代理ユーザ、入力済みの認証情報、プロキシ認証画面の順に使う。
+        ''' </summary>
+        ''' <returns>False：プロキシ認証画面でキャンセルされた</returns>
+        Private Shared Function SetProxyCredential(ByVal proxy As IWebProxy) As Boolean
+            Dim proxyAuth As String = Nothing
+            If proxy Is Nothing OrElse Not New S1CLOfficeClientSetting().settingDictionary.TryGetValue("proxyAuth", proxyAuth) OrElse proxyAuth <> "1" Then
+                Return True
+            End If
+            If SilentModeManager.silentModeFlag Then
+                If Not String.IsNullOrWhiteSpace(SilentModeManager.proxyUserId) Then
+                    proxy.Credentials = New NetworkCredential(SilentModeManager.proxyUserId, SilentModeManager.proxyPassword)
+                End If
+                Return True
+            End If
+            If proxyCredential Is Nothing Then
+                Using proxyForm As New ProxyForm
+                    Dim serverUri As New Uri(ConstNetwork.URL)
+                    proxyForm.ProxyServerUrl = If(proxy.IsBypassed(serverUri), serverUri, proxy.GetProxy(serverUri)).ToString
+                    If proxyForm.ShowDialog() <> DialogResult.OK Then
+                        Return False
+                    End If
+                    proxyCredential = New NetworkCredential(proxyForm.UserId, proxyForm.Password)
+                End Using
+            End If
+            proxy.Credentials = proxyCredential
+            Return True
+        End Function
+
+        ''' <summary>
+        ''' 通信エラーのメッセージを表示し、処理結果情報だけの返却データにする。
+        ''' </summary>
+        Private Shared Function ErrorResponse(ByVal response As Response, ByVal messageId As MessageID, ByVal ParamArray values() As String) As Response
+            Dim message As String = MessageDialog.GetErrorMessage(messageId, values)
+            MessageDialog.ShowMessageDialog(messageId.ToString, message)
+            response.DataSet = New DataSet
+            Dim resultTable As New DataSetLibrary.ShoriKekkaJouhouDataTable
+            resultTable.Rows.Add("0003", messageId.ToString, message)
+            response.DataSet.Tables.Add(resultTable)
+            Return response
         End Function
 
         ''' <summary>
