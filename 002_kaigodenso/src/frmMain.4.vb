@@ -125,10 +125,8 @@ Partial Public Class frmMain
                     If row.IsNewRow Then Exit For
                     Dim checkVal As String = row.Cells("shutoku_taisho").Value
                     If CBool(checkVal) = True Then
-                        ' Documents are requested by name, not by number, so the name column must
-                        ' hold the value the server expects.
-                        tsuchiBunshoList.Add(dgvTuuchiList.Rows(row.Index).Cells("tsuchi_bunsho_name").Value.ToString())
-                        MyLogger.Info(String.Format("tsuchi_bunsho_name:{0}", dgvTuuchiList.Rows(row.Index).Cells("tsuchi_bunsho_name").Value.ToString()))
+                        tsuchiBunshoList.Add(dgvTuuchiList.Rows(row.Index).Cells("tsuchi_bunsho_no").Value.ToString())
+                        MyLogger.Info(String.Format("tsuchi_bunsho_no:{0}", dgvTuuchiList.Rows(row.Index).Cells("tsuchi_bunsho_no").Value.ToString()))
                     End If
                 Next
                 Dim userid As String = lblLoginID.Text
@@ -136,7 +134,7 @@ Partial Public Class frmMain
                 Dim isUpdate As Boolean = False
                 Dim tsuchiBunshoFileResult As New ResultClass.TsuchiBunshoFileResult
                 MyLogger.Info("[API_TuuchiBunsho_Download GetTsuchiBunshoFile]  STRT")
-                ' All checked names go in one call, and the result carries one file name and one
+                ' All checked numbers go in one call, and the result carries one file name and one
                 ' stream for all of them.
                 tsuchiBunshoFileResult = LogicClass.TsuchiBunshoLogic.GetTsuchiBunshoFile(
                                                         jigyoshoBango, seikyusakiTodofukenBango,
