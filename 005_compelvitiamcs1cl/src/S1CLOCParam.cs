@@ -366,11 +366,11 @@ namespace com.pelvitia.mc.s1.cl
                 }
                 catch (S1CLOAException e)
                 {
-                    // 0x20006003 is singled out as a possibly damaged or altered file
+                    // 536936451 is singled out as a possibly damaged or altered file
                     // (S1CLM0007E). Any other cipher code becomes S1CLM0008E.
-                    if (e.Code == 0x20006003)
+                    if (e.Code == 536936451)
                     {
-                        // 536936451(0x20006003)：ファイルが壊れている可能性（改ざん）
+                        // 536936451：ファイルが壊れている可能性（改ざん）
                         throw new S1CLOCException("S1CLM0007E",
                             (String)Properties.Settings.Default["S1CLM0007E"]);
                     }
@@ -458,9 +458,9 @@ namespace com.pelvitia.mc.s1.cl
                 {
                     // The damaged-file case maps to S1CLM0003E and everything else to S1CLM0004E.
                     // Each decrypt method has its own pair of codes.
-                    if (e.Code == 0x20006003)
+                    if (e.Code == 536936451)
                     {
-                        // 536936451(0x20006003)：ファイルが壊れている可能性（改ざん）
+                        // 536936451：ファイルが壊れている可能性（改ざん）
                         throw new S1CLOCException("S1CLM0003E",
                             (String)Properties.Settings.Default["S1CLM0003E"]);
                     }
@@ -545,9 +545,9 @@ namespace com.pelvitia.mc.s1.cl
                 {
                     // The structure XML uses S1CLM0005E for a damaged file and S1CLM0006E
                     // otherwise.
-                    if (e.Code == 0x20006003)
+                    if (e.Code == 536936451)
                     {
-                        // 536936451(0x20006003)：ファイルが壊れている可能性（改ざん）
+                        // 536936451：ファイルが壊れている可能性（改ざん）
                         throw new S1CLOCException("S1CLM0005E",
                             (String)Properties.Settings.Default["S1CLM0005E"]);
                     }
@@ -632,9 +632,9 @@ namespace com.pelvitia.mc.s1.cl
                 {
                     // The proxy letter uses S1CLM0012E for a damaged file and S1CLM0013E
                     // otherwise.
-                    if (e.Code == 0x20006003)
+                    if (e.Code == 536936451)
                     {
-                        // 536936451(0x20006003)：ファイルが壊れている可能性（改ざん）
+                        // 536936451：ファイルが壊れている可能性（改ざん）
                         throw new S1CLOCException("S1CLM0012E",
                             (String)Properties.Settings.Default["S1CLM0012E"]);
                     }
@@ -715,7 +715,7 @@ namespace com.pelvitia.mc.s1.cl
             catch (S1CLOAException ee)
             {
                 //復号できなかった場合
-                if (ee.Code == (long)0x20006002)
+                if (ee.Code == 536936450L)
                 {
                     S1CLCMLog.error(className_, methodName, 1, "S1CLM0002E",
                         (String)Properties.Settings.Default["S1CLM0002E"]);
