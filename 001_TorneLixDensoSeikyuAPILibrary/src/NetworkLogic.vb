@@ -148,10 +148,12 @@ Namespace Common
                 Return ErrorResponse(response, MessageID.S1DSM2001E, LabeledEnumAttribute.GetLabel(process))
             End Try
 
-            'ログイン結果：利用者エラー(0002)はログイン失敗としてセッションを破棄する
+            'ログイン結果：利用者エラー(0002)はログイン失敗としてセッションを破棄し、メッセージを表示する
             If requiredLoginFlag Then
-                If response.DataSet.Tables("ShoriKekkaJouhou").Rows(0)("KekkaCode").ToString = "0002" Then
+                Dim resultRow As DataRow = response.DataSet.Tables("ShoriKekkaJouhou").Rows(0)
+                If resultRow(0).ToString = "0002" Then
                     SessionManager.ClearSession(response.UserId)
+                    MessageDialog.ShowMessageDialog(resultRow(1).ToString, resultRow(2).ToString)
                 Else
                     SessionManager.CreateSession(response.UserId, password)
                 End If

@@ -478,7 +478,7 @@ Partial Public Class frmMain
         cmbKekkaTargetM.DataSource = dtMonth
         cmbKekkaTargetM.DisplayMember = "NAME"
         cmbKekkaTargetM.ValueMember = "ID"
-        cmbKekkaTargetM.SelectedValue = Convert.ToInt32(nowDate.ToString("MM", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+        cmbKekkaTargetM.SelectedValue = CStr(Convert.ToInt32(nowDate.ToString("MM", System.Globalization.DateTimeFormatInfo.InvariantInfo)))
 
         '年の選択肢
         dtYear = New DataTable()

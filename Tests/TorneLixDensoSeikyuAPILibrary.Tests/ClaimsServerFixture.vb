@@ -3,8 +3,8 @@ Imports System.Text
 
 ''' <summary>
 ''' The claims server stand-in (stubs/ClaimsServer), started in the test process on the port of the
-''' library's ServerURL setting, with a data folder that the tests of the "ClaimsServer" collection
-''' empty and seed.
+''' library's ServerURL setting (so a stand-in started by hand on that port must be stopped first), with
+''' a data folder that the tests of the "ClaimsServer" collection empty and seed.
 ''' </summary>
 Public Class ClaimsServerFixture
     Implements IDisposable

@@ -5,7 +5,7 @@ using System.Globalization;
 using System.IO;
 using System.IO.Compression;
 using System.Linq;
-using System.Net;
+using System.Security;
 using System.Text;
 using System.Xml.Linq;
 
@@ -451,7 +451,7 @@ namespace ClaimsServer
                 new[] { "取消依頼日時", cancel["iraiNichiji"] }, new[] { "取消結果", cancel["kekkaFlag"] == "1" ? "取消済" : "取消不可" },
             };
             return "<!DOCTYPE html>\r\n<html><head><meta charset=\"utf-8\"><title>取消結果</title></head><body><h1>取消結果</h1><table>\r\n"
-                + string.Concat(rows.Select(r => "<tr><th>" + r[0] + "</th><td>" + WebUtility.HtmlEncode(r[1]) + "</td></tr>\r\n"))
+                + string.Concat(rows.Select(r => "<tr><th>" + r[0] + "</th><td>" + SecurityElement.Escape(r[1]) + "</td></tr>\r\n"))
                 + "</table></body></html>\r\n";
         }
 

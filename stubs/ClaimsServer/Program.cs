@@ -32,6 +32,7 @@ namespace ClaimsServer
             }
             using (Server server = Server.Start(port, args[1]))
             {
+                server.Log = Console.Out;
                 Console.WriteLine("ClaimsServer listening on {0} with data in {1}", server.Url, server.Records.Folder);
                 Thread.Sleep(Timeout.Infinite);
             }
@@ -58,6 +59,9 @@ namespace ClaimsServer
         public string Url { get; }
 
         public Records Records { get; }
+
+        /// <summary>Where each request is logged, one line each; nowhere unless set.</summary>
+        public TextWriter Log { get; set; } = TextWriter.Null;
 
         public static Server Start(int port, string dataFolder)
         {
@@ -119,17 +123,17 @@ namespace ClaimsServer
                 response.OutputStream.Write(body.ToArray(), 0, (int)body.Length);
                 response.OutputStream.Close();
                 DataRow result = reply.Tables["ShoriKekkaJouhou"].Rows[0];
-                Console.WriteLine("{0:HH:mm:ss} {1} {2} -> {3} {4}", DateTime.Now, form["processName"],
+                Log.WriteLine("{0:HH:mm:ss} {1} {2} -> {3} {4}", DateTime.Now, form["processName"],
                     form.TryGetValue("userId", out string user) ? user : "-", result["KekkaCode"], result["MessageID"]);
             }
             catch (Exception e)
             {
-                Console.Error.WriteLine(e);
+                Log.WriteLine(e);
                 try { Status(response, 500, e.Message); } catch (Exception) { }
             }
         }
 
-        private static void Status(HttpListenerResponse response, int code, string text)
+        private void Status(HttpListenerResponse response, int code, string text)
         {
             byte[] body = Encoding.UTF8.GetBytes(text);
             response.StatusCode = code;
@@ -137,7 +141,7 @@ namespace ClaimsServer
             response.ContentLength64 = body.Length;
             response.OutputStream.Write(body, 0, body.Length);
             response.OutputStream.Close();
-            Console.WriteLine("{0:HH:mm:ss} HTTP {1} {2}", DateTime.Now, code, text);
+            Log.WriteLine("{0:HH:mm:ss} HTTP {1} {2}", DateTime.Now, code, text);
         }
 
         private static Dictionary<string, string> ReadForm(HttpListenerRequest request)
