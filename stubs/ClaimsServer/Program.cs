@@ -11,6 +11,12 @@
 // and columns carry the names of the library's typed DataSets; ShoriKekkaJouhou (KekkaCode "0001"
 // success, "0002" user error such as a failed login, "0003" function error; MessageID; MessageNaiyou).
 // A file named "maintenance" in the data folder makes every request answer 503.
+//
+// Data folder, seeded by hand (tab-separated UTF-8, a line of column names first; Records.Layout
+// names the columns): users.tsv, claims.tsv, cancels.tsv, tsuuchi.tsv with the documents in
+// tsuuchi/, oshirase.tsv with the attachments in oshirase/<oshiraseBangou>/, kidoku.tsv, and the
+// files that GetShiteiFile fetches in files/<directory>/: api/SeikyuInfoDefinition…,
+// manual/<id>_<name>.<ext> (ManualList.csv is made from these), client/<update file>.
 using System;
 using System.Collections.Generic;
 using System.Data;
