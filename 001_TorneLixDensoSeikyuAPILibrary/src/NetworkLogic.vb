@@ -1,7 +1,11 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Net
+Imports System.Security.Cryptography
 Imports System.Text
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
+Imports System.Xml
 
 Namespace Common
 
@@ -206,11 +210,273 @@ Namespace Common
         End Function
 
         ''' <summary>
+        ''' 送信クライアントの組み込み鍵のSHA-256ダイジェスト(送信クライアントが組み込み鍵から作るAES鍵)。Key.datの共通鍵はこの鍵で暗号化する。
+        ''' </summary>
+        Private Shared ReadOnly clientKeyDigest As Byte() = Convert.FromBase64String("6US0NGMf73ms5LjNY9kGf5d0ev/mJklGhBoOMLcak7c=")
+
+        ''' <summary>
         ''' 送信クライアントを起動して請求情報を署名・送信する。
+        ''' 受け渡しファイルを共通鍵で暗号化して作業フォルダに置き、送信クライアントの終了を待って結果を読む。
         ''' </summary>
         Friend Shared Function SendSeikyuJoho(ByVal jigyoshoNo As String, ByVal todofukenNo As String, ByVal soshinFilePathList As List(Of String), ByVal shoriTaishoNengetsu As String, ByVal seikyuKubun As String, ByVal serviceTeikyoNengetsuList As List(Of String), ByVal shoruiMeiCountDic As Dictionary(Of String, Integer), ByVal dataShubetsuHaveDic As Dictionary(Of String, List(Of String)), ByVal userId As String, ByVal userIdDisableFlag As Boolean, ByVal version As String) As ResultClass.SendResultData
-            ' The body comes with issue 6 (the send through the sending client).
-            Throw New NotImplementedException()
+            Dim result As New ResultClass.SendResultData With {.userID = If(userId, String.Empty), .password = String.Empty}
+
+            'パスワード：サイレントモード → セッション(どちらも無ければ送信クライアントのログイン画面で入力する)
+            Dim password As String = String.Empty
+            Dim session As SessionInfo = SessionManager.GetSession(userId)
+            If SilentModeManager.silentModeFlag Then
+                password = SilentModeManager.password
+            ElseIf session IsNot Nothing Then
+                password = session.password
+            End If
+
+            '作業フォルダ(前回の受け渡しファイルは消す)
+            Dim folder As String = ConstPath.GCstrS1CLClientFolder
+            If FileUtil.FolderExists(folder, "送信クライアント作業フォルダ") Then
+                FileUtil.DeleteFolder(folder, "送信クライアント作業フォルダ")
+            End If
+            FileUtil.CreateFolder(folder, "送信クライアント作業フォルダ")
+
+            '共通鍵：Key.datには送信クライアントの組み込み鍵で暗号化して置く
+            Dim secretKey(31) As Byte
+            Using rng As RandomNumberGenerator = RandomNumberGenerator.Create()
+                rng.GetBytes(secretKey)
+            End Using
+            FileUtil.CreateFile(Path.Combine(folder, ConstSend.GCstrKeyFileName), EncryptForClient(clientKeyDigest, secretKey), ConstSend.GCstrKeyFileName)
+
+            '構成管理情報、添付ファイル一覧、ログイン情報、Proxy認証情報、OFFICE申請ファイル
+            Dim targetXml As New StringBuilder(ConstSend.GCstrTargetXmlTag01Start)
+            For i As Integer = 1 To soshinFilePathList.Count
+                targetXml.Append(ConstSend.GCstrTargetXmlTag02Start & i & ">" & XmlUtil.ConvertEscapeString(soshinFilePathList(i - 1)) & ConstSend.GCstrTargetXmlTag02End & i & ">")
+            Next
+            targetXml.Append(ConstSend.GCstrTargetXmlTag01End)
+            Dim loginXml As String = ConstSend.GCstrLoginInfoXmlTag01Start &
+                ConstSend.GCstrLoginInfoXmlTag02Start & XmlUtil.ConvertEscapeString(result.userID) & ConstSend.GCstrLoginInfoXmlTag02End &
+                ConstSend.GCstrLoginInfoXmlTag03Start & XmlUtil.ConvertEscapeString(password) & ConstSend.GCstrLoginInfoXmlTag03End &
+                ConstSend.GCstrLoginInfoXmlTag04Start & If(userIdDisableFlag, "TRUE", "FALSE") & ConstSend.GCstrLoginInfoXmlTag04End &
+                ConstSend.GCstrLoginInfoXmlTag01End
+            WriteClientFile(folder, ConstSend.GCXmlDefineEncXMLNmae, secretKey, CreateDefineXml(jigyoshoNo, todofukenNo, soshinFilePathList, shoriTaishoNengetsu, seikyuKubun, serviceTeikyoNengetsuList, shoruiMeiCountDic, dataShubetsuHaveDic, version))
+            WriteClientFile(folder, ConstSend.GCXmlTargetEncXMLNmae, secretKey, targetXml.ToString)
+            WriteClientFile(folder, ConstSend.GCXmlLoginInfoEncXMLNmae, secretKey, loginXml)
+            Dim hasProxyInfo As Boolean = FileUtil.FileExists(ConstPath.GCstrInnerProxyInfoFile, "情報")
+            If hasProxyInfo Then
+                WriteClientFile(folder, ConstSend.GCXmlProxyInfoEncXMLNmae, secretKey, FileUtil.ReadFile(ConstPath.GCstrInnerProxyInfoFile))
+            End If
+            WriteClientFile(folder, ConstSend.GCstrFileNameDummy, secretKey, String.Empty)
+
+            '起動パラメタ
+            Dim paramXml As New StringBuilder(ConstSend.GCstrParameterXmlTag13Start)
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag01Start, Path.Combine(folder, ConstSend.GCstrFileNameDummy), ConstSend.GCstrParameterXmlTag01End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag02Start, Path.Combine(folder, ConstSend.GCXmlDefineEncXMLNmae), ConstSend.GCstrParameterXmlTag02End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag03Start, Path.Combine(folder, ConstSend.GCstrKeyFileName), ConstSend.GCstrParameterXmlTag03End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag04Start, Path.Combine(folder, ConstSend.GCXmlTargetEncXMLNmae), ConstSend.GCstrParameterXmlTag04End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag07Start, todofukenNo, ConstSend.GCstrParameterXmlTag07End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag08Start, ConstSend.GCstrTetsudukiID, ConstSend.GCstrParameterXmlTag08End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag09Start, ConstSend.GCstrProcedureVersion01, ConstSend.GCstrParameterXmlTag09End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag10Start, ConstSend.GCstrProcedureVersion02, ConstSend.GCstrParameterXmlTag10End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag11Start, ConstSend.GCstrRenkeiShubetsu, ConstSend.GCstrParameterXmlTag11End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag12Start, Path.Combine(folder, ConstSend.GCstrS1CLClientResultFileName), ConstSend.GCstrParameterXmlTag12End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag14Start, Path.Combine(folder, ConstSend.GCXmlLoginInfoEncXMLNmae), ConstSend.GCstrParameterXmlTag14End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag15Start, Path.Combine(folder, ConstSend.GCstrS1CLClientResultShomeiToolFileName), ConstSend.GCstrParameterXmlTag15End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag16Start, Path.Combine(folder, ConstSend.GCstrS1CLClientResultSeikyuUketsukeEncFileName), ConstSend.GCstrParameterXmlTag16End))
+            If hasProxyInfo Then
+                paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag17Start, Path.Combine(folder, ConstSend.GCXmlProxyInfoEncXMLNmae), ConstSend.GCstrParameterXmlTag17End))
+            End If
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag18Start, ConstNetwork.URL, ConstSend.GCstrParameterXmlTag18End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag19Start, Path.Combine(folder, ConstSend.GCstrErrorFileName), ConstSend.GCstrParameterXmlTag19End))
+            paramXml.Append(ConstSend.GCstrParameterXmlTag13End)
+            Dim paramPath As String = Path.Combine(folder, ConstSend.GCstrParameterFileName)
+            XmlUtil.WriteXml(paramPath, paramXml.ToString)
+
+            '送信クライアントを起動し、終了を待つ(サイレントモードは /s、警告無視は /s /i)
+            Dim arguments As String = """" & paramPath & """"
+            If SilentModeManager.silentModeFlag Then
+                arguments &= If(SilentModeManager.ignoreWarningFlag, ConstSend.GCstrOptionSilentModeIgnoreWarning, ConstSend.GCstrOptionSilentMode)
+            End If
+            Dim exitCode As Integer
+            Using proc As Process = Process.Start(RegistryUtil.GetValue(RegistryUtil.GCstrKeyS1CLOfficeClient, RegistryUtil.GCstrValueNamePath), arguments)
+                proc.WaitForExit()
+                exitCode = proc.ExitCode
+            End Using
+
+            SetResultSendSeikyuJoho(folder, secretKey, exitCode, result)
+            FileUtil.DeleteFolder(folder, "送信クライアント作業フォルダ")
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' 構成管理情報XML(Define.xml)：申請書情報にキー情報、添付書類、件数情報、バージョンを持つ。空白は入れない(署名対象になるため)。
+        ''' </summary>
+        Private Shared Function CreateDefineXml(ByVal jigyoshoNo As String, ByVal todofukenNo As String, ByVal soshinFilePathList As List(Of String), ByVal shoriTaishoNengetsu As String, ByVal seikyuKubun As String, ByVal serviceTeikyoNengetsuList As List(Of String), ByVal shoruiMeiCountDic As Dictionary(Of String, Integer), ByVal dataShubetsuHaveDic As Dictionary(Of String, List(Of String)), ByVal version As String) As String
+            Dim xml As New StringBuilder
+            xml.Append(ConstSend.GCstrDefineXmlTag01Start & ConstSend.GCstrDefineXmlTag14Start & ConstSend.GCstrDefineXmlTag15Start)
+            xml.Append(ConstSend.GCstrDefineXmlTag75Start & ConstSend.GCstrTetsudukiID & ConstSend.GCstrDefineXmlTag75End)
+            xml.Append(ConstSend.GCstrDefineXmlTag06Start & ConstSend.GCstrTetsudukiMei & ConstSend.GCstrDefineXmlTag06End)
+            xml.Append(ConstSend.GCstrDefineXmlTag16Start & ConstSend.GCstrTetsudukiID & ConstSend.GCstrDefineXmlTag16End)
+            xml.Append(ConstSend.GCstrDefineXmlTag17Start & ConstSend.GCstrProcedureVersion01 & ConstSend.GCstrDefineXmlTag17End)
+            xml.Append(ConstSend.GCstrDefineXmlTag19Start & ConstSend.GCstrPageNo & ConstSend.GCstrDefineXmlTag19End)
+            xml.Append(ConstSend.GCstrDefineXmlTag23Start & ConstSend.GCstrShinseiBi & ConstSend.GCstrDefineXmlTag23End)
+
+            'キー情報：請求先連合会、事業所番号、請求年月、テスト請求有無(1：テスト 0：本番)、サービス提供年月毎の事業所マスタチェック
+            xml.Append(ConstSend.GCstrDefineXmlTag24Start)
+            xml.Append(ConstSend.GCstrDefineXmlTag25Start & XmlUtil.ConvertEscapeString(todofukenNo) & ConstSend.GCstrDefineXmlTag25End)
+            xml.Append(ConstSend.GCstrDefineXmlTag26Start & XmlUtil.ConvertEscapeString(jigyoshoNo) & ConstSend.GCstrDefineXmlTag26End)
+            xml.Append(ConstSend.GCstrDefineXmlTag27Start & XmlUtil.ConvertEscapeString(shoriTaishoNengetsu) & ConstSend.GCstrDefineXmlTag27End)
+            xml.Append(ConstSend.GCstrDefineXmlTag28Start & seikyuKubun & ConstSend.GCstrDefineXmlTag28End)
+            For Each serviceTeikyoNengetsu As String In serviceTeikyoNengetsuList
+                xml.Append(ConstSend.GCstrDefineXmlTag32Start & ConstSend.GCstrDefineXmlTag33Start & XmlUtil.ConvertEscapeString(jigyoshoNo) & ConstSend.GCstrDefineXmlTag33End)
+                xml.Append(ConstSend.GCstrDefineXmlTag34Start & XmlUtil.ConvertEscapeString(serviceTeikyoNengetsu) & ConstSend.GCstrDefineXmlTag34End & ConstSend.GCstrDefineXmlTag32End)
+            Next
+            xml.Append(ConstSend.GCstrDefineXmlTag24End)
+
+            '添付書類(添付ファイル一覧のファイルN毎に、書類名、データ種別、ファイル名)
+            Dim shoruiMei As New StringBuilder(ConstSend.GCstrDefineXmlTag70Start)
+            Dim dataShubetsu As New StringBuilder(ConstSend.GCstrDefineXmlTag85Start)
+            Dim fileMei As New StringBuilder(ConstSend.GCstrDefineXmlTag76Start)
+            For i As Integer = 1 To soshinFilePathList.Count
+                Dim fileName As String = Path.GetFileName(soshinFilePathList(i - 1))
+                Dim haveDataShubetsu As List(Of String) = dataShubetsuHaveDic(fileName)
+                shoruiMei.Append(ConstSend.GCstrDefineXmlTag71Start & i & ">" & XmlUtil.ConvertEscapeString(haveDataShubetsu(1)) & ConstSend.GCstrDefineXmlTag71End & i & ">")
+                dataShubetsu.Append(ConstSend.GCstrDefineXmlTag86Start & i & ">" & XmlUtil.ConvertEscapeString(haveDataShubetsu(0)) & ConstSend.GCstrDefineXmlTag86End & i & ">")
+                fileMei.Append(ConstSend.GCstrDefineXmlTag77Start & i & ">" & XmlUtil.ConvertEscapeString(fileName) & ConstSend.GCstrDefineXmlTag77End & i & ">")
+            Next
+            xml.Append(shoruiMei.Append(ConstSend.GCstrDefineXmlTag70End)).Append(dataShubetsu.Append(ConstSend.GCstrDefineXmlTag85End)).Append(fileMei.Append(ConstSend.GCstrDefineXmlTag76End))
+
+            '件数情報(請求書類名N、件数N)
+            xml.Append(ConstSend.GCstrDefineXmlTag79Start)
+            Dim no As Integer = 0
+            For Each shoruiMeiCount As KeyValuePair(Of String, Integer) In shoruiMeiCountDic
+                no += 1
+                xml.Append(ConstSend.GCstrDefineXmlTag80Start & no & ">" & XmlUtil.ConvertEscapeString(shoruiMeiCount.Key) & ConstSend.GCstrDefineXmlTag80End & no & ">")
+                xml.Append(ConstSend.GCstrDefineXmlTag82Start & no & ">" & shoruiMeiCount.Value & ConstSend.GCstrDefineXmlTag82End & no & ">")
+            Next
+            xml.Append(ConstSend.GCstrDefineXmlTag79End)
+
+            xml.Append(ConstSend.GCstrDefineXmlTag83Start & XmlUtil.ConvertEscapeString(If(version, String.Empty)) & ConstSend.GCstrDefineXmlTag83End)
+            xml.Append(ConstSend.GCstrDefineXmlTag89Start & XmlUtil.ConvertEscapeString(VersionUtil.GetDSInstallerVersion()) & ConstSend.GCstrDefineXmlTag89End)
+            xml.Append(ConstSend.GCstrDefineXmlTag15End & ConstSend.GCstrDefineXmlTag14End & ConstSend.GCstrDefineXmlTag01End)
+            Return xml.ToString
+        End Function
+
+        Private Shared Function ParameterElement(ByVal startTag As String, ByVal value As String, ByVal endTag As String) As String
+            Return startTag & XmlUtil.ConvertEscapeString(value) & endTag
+        End Function
+
+        ''' <summary>
+        ''' 受け渡しファイルを共通鍵で暗号化して作業フォルダに書く
+        ''' </summary>
+        Private Shared Sub WriteClientFile(ByVal folder As String, ByVal fileName As String, ByVal secretKey As Byte(), ByVal text As String)
+            FileUtil.CreateFile(Path.Combine(folder, fileName), EncryptForClient(secretKey, Encoding.UTF8.GetBytes(text)), fileName)
+        End Sub
+
+        ''' <summary>
+        ''' 送信クライアントとの暗号化(AES-256-CBC、先頭16バイトがIV)
+        ''' </summary>
+        Private Shared Function EncryptForClient(ByVal key As Byte(), ByVal data As Byte()) As Byte()
+            Try
+                Using aes As Aes = Aes.Create()
+                    aes.Key = key
+                    aes.GenerateIV()
+                    Using encryptor As ICryptoTransform = aes.CreateEncryptor()
+                        Return aes.IV.Concat(encryptor.TransformFinalBlock(data, 0, data.Length)).ToArray()
+                    End Using
+                End Using
+            Catch ex As CryptographicException
+                Throw New CryptException("送信クライアントに渡すファイルを暗号化できませんでした。", ex)
+            End Try
+        End Function
+
+        Private Shared Function DecryptFromClient(ByVal key As Byte(), ByVal data As Byte()) As Byte()
+            Try
+                Using aes As Aes = Aes.Create()
+                    aes.Key = key
+                    aes.IV = data.Take(16).ToArray()
+                    Using decryptor As ICryptoTransform = aes.CreateDecryptor()
+                        Return decryptor.TransformFinalBlock(data, 16, data.Length - 16)
+                    End Using
+                End Using
+            Catch ex As CryptographicException
+                Throw New CryptException("送信クライアントの処理結果を復号できませんでした。", ex)
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' 送信クライアントの処理結果を設定する。処理結果コードはエラー情報ファイル(8桁の16進)から取り
+        ''' (プロセスの終了コードは環境によって下位8ビットに切り詰められるため)、無い場合だけ終了コードを使う。
+        ''' </summary>
+        Private Shared Sub SetResultSendSeikyuJoho(ByVal folder As String, ByVal secretKey As Byte(), ByVal exitCode As Integer, ByVal result As ResultClass.SendResultData)
+            Dim resultCode As Integer = exitCode
+            Dim errorInfoPath As String = Path.Combine(folder, ConstSend.GCstrErrorFileName)
+            If ExistsClientFile(errorInfoPath) Then
+                Dim errorInfo As Dictionary(Of String, String) = XmlUtil.ReadXml(errorInfoPath)
+                resultCode = Convert.ToInt32(errorInfo(ConstSend.GCstrErrorInfoResult), 16)
+                errorInfo.TryGetValue(ConstSend.GCstrErrorInfoMessageID, result.messageId)
+                errorInfo.TryGetValue(ConstSend.GCstrErrorInfoMessage, result.message)
+            End If
+
+            'ログイン結果(ユーザID、パスワード、ログイン後最終通信日時。ログインしていなければ日時は空)
+            Dim loginResultPath As String = Path.Combine(folder, ConstSend.GCstrS1CLClientResultShomeiToolFileName)
+            If ExistsClientFile(loginResultPath) Then
+                Dim loginResult As New XmlDocument
+                loginResult.Load(New MemoryStream(DecryptFromClient(secretKey, File.ReadAllBytes(loginResultPath))))
+                result.userID = loginResult.DocumentElement(ConstSend.GCstrLoginInfoUserId).InnerText
+                result.password = loginResult.DocumentElement(ConstSend.GCstrLoginInfoPassword).InnerText
+                result.lastConnectTime = loginResult.DocumentElement(ConstSend.GCstrLoginInfoLastConnectTime).InnerText
+            End If
+            result.HasLoginError = String.IsNullOrEmpty(result.lastConnectTime)
+
+            '電子請求受付システムの処理結果：画面HTMLの到達番号、到達日時、メッセージ(サイレントモードでは画面HTMLを追加データにする)
+            Dim uketsukeResultPath As String = Path.Combine(folder, ConstSend.GCstrS1CLClientResultSeikyuUketsukeEncFileName)
+            If ExistsClientFile(uketsukeResultPath) Then
+                Dim uketsukeResult As String = Encoding.UTF8.GetString(DecryptFromClient(secretKey, File.ReadAllBytes(uketsukeResultPath)))
+                Dim htmlMatch As Match = Regex.Match(uketsukeResult, ConstSend.GCstrReglexHtmlBase64)
+                If htmlMatch.Success Then
+                    Dim html As Byte() = Convert.FromBase64String(htmlMatch.Groups(ConstSend.GCstrReglexHtmlBase64Key).Value)
+                    Dim htmlText As String = Encoding.UTF8.GetString(html)
+                    result.arriveNo = HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyTotatsuBango)
+                    DateTime.TryParseExact(HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyTotatsuNichiji), "yyyyMMddHHmmss", Nothing, DateTimeStyles.None, result.arriveDate)
+                    result.messageId = HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyMessageID)
+                    result.message = HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyMessageNaiyou)
+                    If SilentModeManager.silentModeFlag Then
+                        SilentModeManager.additionalData = New MemoryStream(html)
+                    End If
+                End If
+            End If
+
+            '処理結果：4096 到達(到達番号は処理結果ファイルの1行目)、4097 到達エラー、33～45 キャンセル、その他(-1 システムエラーを含む)はエラー
+            Select Case resultCode
+                Case ConstSend.GCstrS1CLClientReturnTotatsu
+                    result.result = [Enum].Result.Success
+                    Dim arriveNoPath As String = Path.Combine(folder, ConstSend.GCstrS1CLClientResultFileName)
+                    If ExistsClientFile(arriveNoPath) Then
+                        result.arriveNo = File.ReadAllLines(arriveNoPath)(0)
+                    End If
+                Case ConstSend.GCstrS1CLClientReturnTotatsuError
+                    result.result = [Enum].Result.FormError
+                Case ConstSend.GCstrS1CLClientReturnCancelMin To ConstSend.GCstrS1CLClientReturnCancelMax
+                    result.result = [Enum].Result.Cancel
+                Case Else
+                    result.result = [Enum].Result.Error
+                    If String.IsNullOrEmpty(result.messageId) Then
+                        result.messageId = ConstSend.GCstrResultIgnoranceCaption
+                        result.message = ConstSend.GCstrResultIgnoranceCaption
+                    End If
+            End Select
+        End Sub
+
+        ''' <summary>
+        ''' 送信クライアントが出力したファイルがあるか(出力先は起動時に空で作られるため、空のファイルは無いものとする)
+        ''' </summary>
+        Private Shared Function ExistsClientFile(ByVal filePath As String) As Boolean
+            Return FileUtil.FileExists(filePath, Path.GetFileName(filePath)) AndAlso New FileInfo(filePath).Length > 0
+        End Function
+
+        ''' <summary>
+        ''' 画面HTMLの隠し項目の値(無ければNothing)
+        ''' </summary>
+        Private Shared Function HiddenValue(ByVal html As String, ByVal key As String) As String
+            Dim hiddenMatch As Match = Regex.Match(html, String.Format(ConstSend.GCstrReglexHtmlFormat, key))
+            Return If(hiddenMatch.Success, WebUtility.HtmlDecode(hiddenMatch.Groups(key).Value), Nothing)
         End Function
 
     End Class

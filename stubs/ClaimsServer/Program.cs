@@ -10,13 +10,15 @@
 // and the request data's own keys. Reply: text/xml, a DataSet's XML with its schema, whose tables
 // and columns carry the names of the library's typed DataSets; ShoriKekkaJouhou (KekkaCode "0001"
 // success, "0002" user error such as a failed login, "0003" function error; MessageID; MessageNaiyou).
-// A file named "maintenance" in the data folder makes every request answer 503.
+// A file named "maintenance" in the data folder makes every request answer 503. The sending
+// client's requests (field uji.verb, form or multipart) are answered by ClientApi.cs.
 //
 // Data folder, seeded by hand (tab-separated UTF-8, a line of column names first; Records.Layout
 // names the columns): users.tsv, claims.tsv, cancels.tsv, tsuuchi.tsv with the documents in
 // tsuuchi/, oshirase.tsv with the attachments in oshirase/<oshiraseBangou>/, kidoku.tsv, and the
 // files that GetShiteiFile fetches in files/<directory>/: api/SeikyuInfoDefinition…,
-// manual/<id>_<name>.<ext> (ManualList.csv is made from these), client/<update file>.
+// manual/<id>_<name>.<ext> (ManualList.csv is made from these), client/<update file>. The server
+// writes what each sent claim held into shinsei/<toutatsuBangou>/.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -51,11 +53,13 @@ namespace ClaimsServer
     {
         private readonly HttpListener listener = new HttpListener();
         private readonly Thread loop;
+        private readonly ClientApi client;
 
         private Server(int port, string dataFolder)
         {
             Url = "http://127.0.0.1:" + port + "/";
             Records = new Records(dataFolder);
+            client = new ClientApi(Records);
             listener.Prefixes.Add(Url);
             listener.Start();
             loop = new Thread(Loop) { IsBackground = true, Name = "ClaimsServer" };
@@ -111,7 +115,14 @@ namespace ClaimsServer
                     Status(response, 405, "POST only");
                     return;
                 }
-                Dictionary<string, string> form = ReadForm(context.Request);
+                var files = new Dictionary<string, (string Name, byte[] Data)>();
+                Dictionary<string, string> form = (context.Request.ContentType ?? "").StartsWith("multipart/form-data")
+                    ? ClientApi.ReadMultipart(context.Request, files) : ReadForm(context.Request);
+                if (form.ContainsKey("uji.verb"))
+                {
+                    Log.WriteLine("{0:HH:mm:ss} {1} -> {2}", DateTime.Now, form["uji.verb"], client.Answer(context, form, files));
+                    return;
+                }
                 DataSet reply = null;
                 if (form.ContainsKey("processName"))
                 {
