@@ -434,9 +434,10 @@ namespace com.pelvitia.mc.s1.cl
             // コマンドライン引数の解析
             for (int i = 0; i < argNum; i++)
             {
-                // Only "/s", "/S", "/i" and "/I" are recognised, and any other '/' argument is
-                // ignored. Any argument not starting with '/' is a path, and the last one wins. An
-                // empty argument has no [0] and throws.
+                // Only "/s", "/S", "/i" and "/I" are recognised. Any other argument not starting
+                // with '/', or naming an existing file (an absolute path on Linux), is a path, and
+                // the last one wins; any other '/' argument is ignored. An empty argument has no
+                // [0] and throws.
                 String arg = args[i];
                 if (arg == "/s" || arg == "/S")
                 {
@@ -448,7 +449,7 @@ namespace com.pelvitia.mc.s1.cl
                     // サイレントモードでセキュリティ警告を無視する
                     paramIgnoreMode_ = true;
                 }
-                else if (arg[0] != '/')
+                else if (arg[0] != '/' || File.Exists(arg))
                 {
                     // ファイルパス
                     filePath = arg;

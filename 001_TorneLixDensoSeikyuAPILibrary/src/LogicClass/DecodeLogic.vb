@@ -245,8 +245,12 @@ Namespace LogicClass
                 If errorInfoDictionary.ContainsKey("エラーメッセージ") Then
                     resultClass.message = errorInfoDictionary.Item("エラーメッセージ")
                 End If
-                ' The exit code is examined only inside this branch. Any code other than the
-                ' listed ones maps to Error.
+                ' The tool writes its whole result code here as 8 hex digits; the exit code may
+                ' arrive cut to 8 bits (4096 as 0 on Linux), so it is used only when this is absent.
+                If errorInfoDictionary.ContainsKey("処理結果") Then
+                    intExitCode = Convert.ToInt32(errorInfoDictionary.Item("処理結果"), 16)
+                End If
+                ' Any code other than the listed ones maps to Error.
                 If ((4096).Equals(intExitCode)) Then
                     'ToolがSuccessを返した場合
                     resultClass.result = [Enum].Result.Success
