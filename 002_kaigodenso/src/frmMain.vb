@@ -160,12 +160,13 @@ Partial Public Class frmMain
 
             '送信待ちの署名一覧からフォルダ名、ファイル名を削除
             dgvSendWaitList.Rows.Clear()
+            IsShomeiSoushinShoriKahi = True
 
             ' This line is reached only when every queued row was sent, and the grid was cleared
             ' just above. Any early return leaves the queue as it was, including rows that were
             ' already sent.
             MyLogger.Info("[API_SendShomeiJoho] END")
-            '戻り値は処理継続を表すFalse
+            '戻り値は全件の送信を終えたことを表すTrue
             Return IsShomeiSoushinShoriKahi
     End Function
 #End Region
