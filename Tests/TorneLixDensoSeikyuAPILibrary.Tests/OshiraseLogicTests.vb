@@ -25,9 +25,11 @@ Public Class OshiraseLogicTests
         Directory.CreateDirectory(Path.Combine(server.DataFolder, "oshirase", "0000000000000001"))
         File.WriteAllText(Path.Combine(server.DataFolder, "oshirase", "0000000000000001", "様式.pdf"), "様式")
         File.WriteAllText(Path.Combine(server.DataFolder, "oshirase", "0000000000000001", "記入例.txt"), "記入例")
-        ' 前の実行で残ったこのユーザのローカルの保存を消す
+        ' 前の実行で残ったこのユーザのローカルの保存と添付ファイルを消す
         File.Delete(String.Format(ConstPath.GCstrOshiraseFile, UserId))
         File.Delete(String.Format(ConstPath.GCstrOshiraseInfoFile, UserId))
+        Dim tenpu As String = String.Format(ConstPath.GCstrOshiraseTenpuFileRootFolder, "0000000000000001")
+        If Directory.Exists(tenpu) Then Directory.Delete(tenpu, True)
         SilentModeManager.EnableSilentMode("pass1")
     End Sub
 
