@@ -1,4 +1,7 @@
+using System;
+using System.Diagnostics;
 using System.IO;
+using System.Xml;
 using Xunit;
 
 namespace com.pelvitia.mc.s1.cl.Tests
@@ -39,6 +42,36 @@ namespace com.pelvitia.mc.s1.cl.Tests
 
             S1CLOCException e = Assert.Throws<S1CLOCException>(() => clparam.analyzeParam());
             Assert.Equal("S1CLM0014E", e.Code);
+        }
+
+        [Fact]
+        public void ClientRunOnADamagedKeyFileEndsWithTheKeyError()
+        {
+            Directory.CreateDirectory(Dir);
+            File.WriteAllBytes(Path.Combine(Dir, "Key.dat"), new byte[48]);
+            string param = Path.Combine(Dir, "param.txt");
+            string errorInfo = Path.Combine(Dir, "ErrorInfo.xml");
+            File.WriteAllText(param,
+                "<?xml version=\"1.0\" encoding=\"utf-8\"?><起動パラメタ>"
+                + "<暗号化OFFICE申請ファイル名>Dummy.enc</暗号化OFFICE申請ファイル名><暗号化XMLファイル名>Define.xml.enc</暗号化XMLファイル名>"
+                + "<暗号化共通鍵ファイル名>" + Path.Combine(Dir, "Key.dat") + "</暗号化共通鍵ファイル名>"
+                + "<暗号化添付ファイル一覧ファイル名>TargetList.xml.enc</暗号化添付ファイル一覧ファイル名><団体コード>13</団体コード>"
+                + "<手続識別子>A</手続識別子><手続バージョン>S001</手続バージョン><OFFICE様式バージョン>0001</OFFICE様式バージョン>"
+                + "<連携種別>01</連携種別><サーバURL>http://127.0.0.1:1/</サーバURL>"
+                + "<エラー情報出力先ファイル名>" + errorInfo + "</エラー情報出力先ファイル名></起動パラメタ>");
+
+            using (Process client = Process.Start(new ProcessStartInfo("mono", "S1CLOfficeClient.exe \"" + param + "\" /s")
+            {
+                UseShellExecute = false,
+                WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory,
+            }))
+            {
+                client.WaitForExit();
+                Assert.Equal(3, client.ExitCode);
+            }
+            XmlDocument info = new XmlDocument();
+            info.Load(errorInfo);
+            Assert.Equal("S1CLM0002E", info.SelectSingleNode("/エラー情報/エラーID").InnerText);
         }
     }
 }
