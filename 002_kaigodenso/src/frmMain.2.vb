@@ -400,6 +400,8 @@ Partial Public Class frmMain
 
         'スタイルシート
         Dim stylesheetUri = Path.Combine(Directory.GetCurrentDirectory(), "transform.xslt")
+        ' Like Setting.xml: the copy in the current folder, or else the one shipped beside the program.
+        If Not File.Exists(stylesheetUri) Then stylesheetUri = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "transform.xslt")
         MyLogger.Info("[stylesheetUriの絶対パス]" & stylesheetUri)
 
 

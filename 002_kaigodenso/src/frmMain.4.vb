@@ -276,7 +276,9 @@ Partial Public Class frmMain
         Try
             ' Relies on DocumentText being empty when no notice is shown; getShomeiStatus clears
             ' it for this reason.
-            If String.IsNullOrEmpty(WebBrowser1.DocumentText.Trim()) Then
+            ' A browser without a page engine (Mono's) has no Document and keeps no DocumentText:
+            ' there the saved preview is what is shown.
+            If If(WebBrowser1.Document Is Nothing, Not File.Exists(WORK_TUUCHI_HTML_PATH), String.IsNullOrEmpty(WebBrowser1.DocumentText.Trim())) Then
                 MessageBox.Show("印刷できる対象がありません",
                                 "確認", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             Else
