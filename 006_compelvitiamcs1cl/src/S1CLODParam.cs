@@ -435,9 +435,9 @@ namespace com.pelvitia.mc.s1.cl
             for (int i = 0; i < argNum; i++)
             {
                 // Only "/s", "/S", "/i" and "/I" are recognised. Any other argument not starting
-                // with '/', or naming an existing file (an absolute path on Linux), is a path, and
-                // the last one wins; any other '/' argument is ignored. An empty argument has no
-                // [0] and throws.
+                // with '/' is a path, and so is an absolute path on Linux (one with a second '/', or
+                // an existing file); any other '/' argument is ignored. The last path wins. An
+                // empty argument has no [0] and throws.
                 String arg = args[i];
                 if (arg == "/s" || arg == "/S")
                 {
@@ -449,7 +449,7 @@ namespace com.pelvitia.mc.s1.cl
                     // サイレントモードでセキュリティ警告を無視する
                     paramIgnoreMode_ = true;
                 }
-                else if (arg[0] != '/' || File.Exists(arg))
+                else if (arg[0] != '/' || arg.IndexOf('/', 1) > 0 || File.Exists(arg))
                 {
                     // ファイルパス
                     filePath = arg;
