@@ -572,12 +572,13 @@ namespace com.pelvitia.mc.s1.cl
         protected override void WndProc(ref Message m)
         {
             //×ボタン操作時にDialogResultにNoを設定する
-            if (m.Msg == 274)
+            if (m.Msg == 274 || m.Msg == 0x10)
             {
                 // The close result depends on the button text. Before a receipt is shown, closing
                 // with × reports No; afterwards it reports OK. It is set ahead of base.WndProc so
-                // the value is already in place when the window closes.
-                if (m.WParam.ToInt32() == 61536)
+                // the value is already in place when the window closes. Under Mono × sends only
+                // WM_CLOSE (0x10), which is told from a Close() in code by the unset DialogResult.
+                if (m.Msg == 274 ? m.WParam.ToInt32() == 61536 : this.DialogResult == DialogResult.None)
                 {
                     if (!btnOK_.Text.Equals(END_BUTTON))
                     {

@@ -14,6 +14,7 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Security;
 using System.Security.Cryptography;
 using System.Security.Cryptography.X509Certificates;
 using System.Security.Cryptography.Xml;
@@ -239,7 +240,7 @@ namespace ClaimsServer
             };
             string page = "<!DOCTYPE html>\r\n<html><head><meta charset=\"utf-8\"><title>" + title + "</title></head><body><h1>" + title
                 + "</h1><p>請求情報が到達しました。</p><table>\r\n"
-                + string.Concat(rows.Select(r => "<tr><th>" + r[0] + "</th><td>" + WebUtility.HtmlEncode(r[1]) + "</td></tr>\r\n")) + "</table>\r\n"
+                + string.Concat(rows.Select(r => "<tr><th>" + r[0] + "</th><td>" + SecurityElement.Escape(r[1]) + "</td></tr>\r\n")) + "</table>\r\n"
                 + Hidden("toutatsuBangou", session.Number) + Hidden("toutatsuNichiji", session.Nichiji)
                 + Hidden("messageID", "S1SVM0011I") + Hidden("messageNaiyou", "請求情報が到達しました。") + "</body></html>\r\n";
             details.Add(new XElement("gamenHtml", Convert.ToBase64String(Encoding.UTF8.GetBytes(page))));
@@ -247,7 +248,7 @@ namespace ClaimsServer
 
         private static string Hidden(string name, string value)
         {
-            return "<input type=\"hidden\" name=\"" + name + "\" value=\"" + WebUtility.HtmlEncode(value) + "\">\r\n";
+            return "<input type=\"hidden\" name=\"" + name + "\" value=\"" + SecurityElement.Escape(value) + "\">\r\n";
         }
 
         /// <summary>
