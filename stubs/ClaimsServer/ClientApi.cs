@@ -38,6 +38,7 @@ namespace ClaimsServer
         private sealed class Session
         {
             public string Kind;
+            public string Target;
             public Dictionary<string, string> User;
             public XmlDocument Document;
             public X509Certificate2 Signer;
@@ -128,6 +129,7 @@ namespace ClaimsServer
                 throw new Refusal("", "S1SVM0004E", "到達番号" + number + "の請求情報がありません。");
             }
             session.Kind = kind == "01" && number.Length > 0 ? "06" : kind;
+            session.Target = number;
             reply.Add(new XElement("shousaiCode", kind == "04" ? "21" : kind == "05" ? "111" : "11"));
             details.Add(new XElement("youshikiShikibetsushi", Procedure), new XElement("youshikiVersion", ProcedureVersion),
                 new XElement("youshikiMeishou", ProcedureName));
@@ -152,7 +154,7 @@ namespace ClaimsServer
                 && DateTime.Now - s.Seen < InUse).ToList();
             if (others.Count > 0 && Optional("kyouseiLoginFlag") != "1")
             {
-                throw new Refusal("", "S1SVM0008W", "ユーザID" + id + "は他の画面でログイン中です。強制的にログインしますか？");
+                throw new Refusal("", "S1SVM0008W", "ユーザID「" + id + "」は他の画面でログイン中です。強制的にログインしますか？");
             }
             others.ForEach(s => s.Ended = true);
             session.User = user;
@@ -183,7 +185,7 @@ namespace ClaimsServer
             if (session.Kind == "05")
             {
                 details.Add(new XElement("tsuushinran", ""), new XElement("mailTitle", "請求情報の訂正について"),
-                    new XElement("mailHombun", "到達番号" + Optional("toutatsuBangou") + "の請求情報を訂正しました。"));
+                    new XElement("mailHombun", "到達番号" + session.Target + "の請求情報を訂正しました。"));
             }
         }
 
