@@ -141,6 +141,7 @@ Friend Class CsvUtil
                             ElseIf (i = UBound(txtRowData)) Then
                                 '前要素が""のデータが欠けてしまっている場合
                                 columnData.Add(cellData)
+                                cellData = String.Empty
                             Else
                                 cellData = cellData & ","
                             End If

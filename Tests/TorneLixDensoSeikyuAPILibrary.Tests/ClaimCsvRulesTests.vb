@@ -29,6 +29,14 @@ Public Class ClaimCsvRulesTests
     End Sub
 
     <Fact>
+    Public Sub UnclosedQuoteStaysInItsOwnRow()
+        File.WriteAllText(csvPath, "1,""a,b" & vbCrLf & "2,c" & vbCrLf, Encoding.GetEncoding("Shift_JIS"))
+        Dim rows = CsvUtil.GetCSVFileData(csvPath)
+        Assert.Equal({"1", """a,b"}, rows(0))
+        Assert.Equal({"2", "c"}, rows(1))
+    End Sub
+
+    <Fact>
     Public Sub OfficeNumberMustHaveTenCharacters()
         Dim result = SendShomeiLogic.SendShomeiJoho("12345", "13", csvPath, "user1")
         Assert.Equal("S1DSM3005E", result.messageId)
