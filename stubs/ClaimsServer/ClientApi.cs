@@ -5,9 +5,14 @@
 // with a new arrival number), the arrival page (doMSShinseiToutatsu) and the end (doMSShinseiShuuryou).
 // Replies are XML: kekkaCode (…I success, …W warning, …E error), shousaiCode, errorCode,
 // toutatsuBangou and shousaiJouhou (message and the verb's details, gamenHtml as one line of Base64).
+// The one procedure is 手続識別子 A, 手続バージョン S001 (the library's). By kind (連携種別): 01-03 log in
+// by user ID, 04 (letter of proxy) by an inquiry number, the arrival number of a recorded claim, 05
+// (correction of a claim) by user ID with the mail screen; 01 with an arrival number is the client's
+// 06 (correction input). Every kind needs a signature, 02 also a letter of proxy. A user ID logged in
+// by another unfinished session is a warning, and a forced login takes that session over.
 // A recorded claim keeps what was sent in shinsei/<toutatsuBangou>/: the signed document
-// (ApplicationDocument.xml), the attachments under their names, the letter of proxy (ininjou), the
-// correspondence text (tsuushinran.txt) and the signing certificate (shomei.cer, DER).
+// (ApplicationDocument.xml), the attachments and letter of proxy under the names the client sent,
+// the correspondence text (tsuushinran.txt) and the signing certificate (shomei.cer, DER).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
