@@ -6,6 +6,8 @@ using System.IO;
 using System.IO.Compression;
 using System.Linq;
 using System.Security;
+using System.Security.Cryptography.Pkcs;
+using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using System.Xml.Linq;
 
@@ -173,16 +175,24 @@ namespace ClaimsServer
             }
         }
 
-        // 署名送信点検結果取得: a .zip holding TransmitInfo.txt, made from the claim's record. No row while
-        // the claim has no result yet. (A "kcps" result is the decode issue's.)
+        // 署名送信点検結果取得: a .zip holding TransmitInfo.txt, made from the claim's record; or a .kcps, an
+        // EnvelopedCms (DER) for the certificate that signed the claim (shinsei/<toutatsuBangou>/shomei.cer)
+        // holding a zip of that .zip as <toutatsuBangou>.zip. No row while the claim has no result yet.
         private void InspectionResult()
         {
             DataTable table = Table("ShomeiTenkenKekkaJouhou", "ShomeiTenkenKekkaFile", "ShomeiTenkenKekkaFileName");
             Dictionary<string, string> claim = Claim(records.Read("claims"));
+            string number = claim["toutatsuBangou"];
+            byte[] zip = Zip(new Dictionary<string, byte[]> { { "TransmitInfo.txt", TransmitInfo(claim) } });
             if (claim["tenkenKekka"] == "zip")
             {
-                table.Rows.Add(Convert.ToBase64String(Zip(new Dictionary<string, byte[]> { { "TransmitInfo.txt", TransmitInfo(claim) } })),
-                    claim["toutatsuBangou"] + ".zip");
+                table.Rows.Add(Convert.ToBase64String(zip), number + ".zip");
+            }
+            else if (claim["tenkenKekka"] == "kcps")
+            {
+                var kcps = new EnvelopedCms(new ContentInfo(Zip(new Dictionary<string, byte[]> { { number + ".zip", zip } })));
+                kcps.Encrypt(new CmsRecipient(new X509Certificate2(ReadFile(records.PathOf("shinsei", number, "shomei.cer")))));
+                table.Rows.Add(Convert.ToBase64String(kcps.Encode()), number + ".kcps");
             }
         }
 

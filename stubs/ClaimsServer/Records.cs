@@ -18,7 +18,8 @@ namespace ClaimsServer
         {
             // offices: the office numbers (事業所番号) the user may act for, comma-separated.
             { "users", new[] { "userId", "password", "offices" } },
-            // tenkenKekka: the form of the inspection result, "zip" (or "kcps"), empty for none yet.
+            // tenkenKekka: the form of the inspection result, "zip" or "kcps" (encrypted for the claim's
+            // signing certificate, shinsei/<toutatsuBangou>/shomei.cer), empty for none yet.
             { "claims", new[] { "toutatsuBangou", "jigyoushoBangou", "todouhukenCode", "seikyuuNengetsu",
                 "kihonStatusCode", "kihonStatusMei", "subStatusCode", "subStatusMei",
                 "errorMessageId", "errorMessage", "toutatsuNichiji", "tenkenKekka" } },
