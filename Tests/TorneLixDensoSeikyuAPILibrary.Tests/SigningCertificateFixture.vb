@@ -16,11 +16,20 @@ Public Class SigningCertificateFixture
 
     Public Sub New()
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "SigningCertificate_" & Guid.NewGuid.ToString("N"))).FullName
-        Run(folder, "openssl", "req -x509 -newkey rsa:2048 -nodes -days 30 -subj /CN=KaigoTaro -keyout key.pem -out cert.pem")
-        Run(folder, "openssl", "pkcs12 -export -in cert.pem -inkey key.pem -out cert.p12 -passout pass:test -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1")
-        Run(folder, "certmgr", "-add -c -p test My cert.p12")
-        Run(folder, "certmgr", "-importKey -c -p test My cert.p12")
-        certificate = New X509Certificate2(Path.Combine(folder, "cert.pem"))
+        ' Mono keeps no usable private key for a key whose private exponent is a byte shorter than its
+        ' modulus (about one key in a hundred): such a certificate is taken out again and another made.
+        Do
+            Run(folder, "openssl", "req -x509 -newkey rsa:2048 -nodes -days 30 -subj /CN=KaigoTaro -keyout key.pem -out cert.pem")
+            Run(folder, "openssl", "pkcs12 -export -in cert.pem -inkey key.pem -out cert.p12 -passout pass:test -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1")
+            Run(folder, "certmgr", "-add -c -p test My cert.p12")
+            Run(folder, "certmgr", "-importKey -c -p test My cert.p12")
+            certificate = New X509Certificate2(Path.Combine(folder, "cert.pem"))
+            Using store As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+                store.Open(OpenFlags.ReadWrite)
+                If store.Certificates.Find(X509FindType.FindByThumbprint, certificate.Thumbprint, False).Cast(Of X509Certificate2)().Any(Function(c) c.HasPrivateKey) Then Exit Do
+                store.Remove(certificate)
+            End Using
+        Loop
         Directory.Delete(folder, True)
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\kaigo\eSeikyuClient\S1CLOfficeClient")
             key.SetValue("Path", Path.Combine(Root, "bin", "S1CLOfficeClient.exe"))
