@@ -18,7 +18,8 @@
 // tsuuchi/, oshirase.tsv with the attachments in oshirase/<oshiraseBangou>/, kidoku.tsv, and the
 // files that GetShiteiFile fetches in files/<directory>/: api/SeikyuInfoDefinition…,
 // manual/<id>_<name>.<ext> (ManualList.csv is made from these), client/<update file>. The server
-// writes what each sent claim held into shinsei/<toutatsuBangou>/.
+// writes what each sent claim held into shinsei/<toutatsuBangou>/; its signing certificate there
+// (shomei.cer, DER) is the one a "kcps" inspection result is encrypted for.
 using System;
 using System.Collections.Generic;
 using System.Data;
