@@ -153,7 +153,7 @@ namespace ClaimsServer
                 return;
             }
             string id = Optional("userId");
-            Dictionary<string, string> user = records.Read("users").FirstOrDefault(u => u["userId"] == id && id.Length > 0 && u["password"] == Optional("password"))
+            Dictionary<string, string> user = records.User(id, Optional("password"))
                 ?? throw new Refusal("", "S1SVM0001E", "ユーザIDまたはパスワードが正しくありません。");
             var others = sessions.Values.Where(s => s != session && s.User != null && s.User["userId"] == id && !s.Ended && s.Number == null
                 && DateTime.Now - s.Seen < InUse).ToList();
@@ -181,7 +181,7 @@ namespace ClaimsServer
             document.Load(new MemoryStream(files["shinseishoXML"].Data));
             session.Signer = Verify((XmlDocument)document.Clone(), files);
             string office = Key(document, "事業所番号");
-            if (office.Length > 0 && !Offices().Contains(office))
+            if (office.Length > 0 && !Records.Offices(session.User).Contains(office))
             {
                 throw new Refusal("", "S1SVM0003E", "事業所番号" + office + "の操作権限がありません。");
             }
@@ -325,11 +325,6 @@ namespace ClaimsServer
             {
                 throw new Refusal("", "S1SVM0009E", "ログインしていません。");
             }
-        }
-
-        private string[] Offices()
-        {
-            return session.User["offices"].Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(o => o.Trim()).ToArray();
         }
 
         private string Optional(string key)

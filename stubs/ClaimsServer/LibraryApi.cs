@@ -106,13 +106,8 @@ namespace ClaimsServer
 
         private Dictionary<string, string> Login()
         {
-            string id = Optional("userId");
-            Dictionary<string, string> found = records.Read("users").FirstOrDefault(u => u["userId"] == id);
-            if (id.Length == 0 || found == null || found["password"] != Optional("password"))
-            {
-                throw new Refusal(UserError, "S1SVM0001E", "ユーザIDまたはパスワードが正しくありません。");
-            }
-            return found;
+            return records.User(Optional("userId"), Optional("password"))
+                ?? throw new Refusal(UserError, "S1SVM0001E", "ユーザIDまたはパスワードが正しくありません。");
         }
 
         // 署名送信ステータス取得: the claims of an office, optionally of one month or of given arrival numbers.
@@ -362,7 +357,7 @@ namespace ClaimsServer
         private IEnumerable<Dictionary<string, string>> VisibleNotices()
         {
             string today = DateTime.Now.ToString("yyyyMMdd", CultureInfo.InvariantCulture);
-            string[] offices = Offices();
+            string[] offices = Records.Offices(user);
             return records.Read("oshirase").Where(n => (n["jigyoushoNo"].Length == 0 || offices.Contains(n["jigyoushoNo"]))
                 && string.CompareOrdinal(n["teijiKaishibi"], today) <= 0 && string.CompareOrdinal(n["teijiShuuryoubi"], today) >= 0);
         }
@@ -372,16 +367,11 @@ namespace ClaimsServer
             return notice["tenpuFileMei"].Split(new[] { '|' }, StringSplitOptions.RemoveEmptyEntries).Take(5).ToArray();
         }
 
-        private string[] Offices()
-        {
-            return user["offices"].Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(o => o.Trim()).ToArray();
-        }
-
         /// <summary>The request's office number, refused unless the user may act for it.</summary>
         private string Office()
         {
             string office = Required("jigyoushoBangou");
-            if (!Offices().Contains(office))
+            if (!Records.Offices(user).Contains(office))
             {
                 throw new Refusal(FunctionError, "S1SVM0003E", "事業所番号" + office + "の操作権限がありません。");
             }
@@ -393,7 +383,7 @@ namespace ClaimsServer
         {
             string number = Required("toutatsuBangou");
             Dictionary<string, string> claim = claims.FirstOrDefault(c => c["toutatsuBangou"] == number);
-            if (claim == null || !Offices().Contains(claim["jigyoushoBangou"]))
+            if (claim == null || !Records.Offices(user).Contains(claim["jigyoushoBangou"]))
             {
                 throw new Refusal(FunctionError, "S1SVM0004E", "到達番号" + number + "の請求情報がありません。");
             }

@@ -84,6 +84,18 @@ namespace ClaimsServer
             Write(kind, rows);
         }
 
+        /// <summary>The user of users.tsv with that ID and password, or null.</summary>
+        public Dictionary<string, string> User(string id, string password)
+        {
+            return id.Length == 0 ? null : Read("users").FirstOrDefault(u => u["userId"] == id && u["password"] == password);
+        }
+
+        /// <summary>A user's office numbers: the offices column, comma-separated.</summary>
+        public static string[] Offices(Dictionary<string, string> user)
+        {
+            return user["offices"].Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(o => o.Trim()).ToArray();
+        }
+
         /// <summary>A new arrival number: the time as yyyyMMddHHmmss and a 5-digit serial (19 digits).</summary>
         public string NewToutatsuBangou()
         {
