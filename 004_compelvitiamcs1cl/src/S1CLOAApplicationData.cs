@@ -75,7 +75,7 @@ namespace com.pelvitia.mc.s1.cl
                 ArrayList Fuzoku_Meisho_ArrayList = new ArrayList();
                 ArrayList Fuzoku_Sansho_ArrayList = new ArrayList();
 
-                int attachfileNum = attachFile.Count;
+                int attachfileNum = Math.Max(attachFile.Count, 100);
 
                 // Elements are numbered from 1, so entry i holds 添付書類名称{i+1} and 添付書類参照情報{i+1}.
                 // With three attachments the names run from 添付書類名称1 to 添付書類名称3.
@@ -103,8 +103,8 @@ namespace com.pelvitia.mc.s1.cl
                 for(int i = 0 ;i<100;i++)
                 {
                     // Names 1 to 100 are probed one by one and missing numbers are skipped, so
-                    // gaps are allowed. For every name found, attachFile must have more than i
-                    // entries, or the array index fails and the whole build ends as 537133058.
+                    // gaps are allowed. Elements exist for every probed number, even when
+                    // attachFile has fewer entries.
                     XmlNode node = seikanXml.SelectSingleNode(string.Format("/構成管理情報/申請書/申請書情報/添付書類名/添付書類名{0}", i + 1));
                     if (node != null)
                     {
