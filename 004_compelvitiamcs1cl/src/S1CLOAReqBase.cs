@@ -261,11 +261,12 @@ namespace com.pelvitia.mc.s1.cl
                 // told apart from general network failure, which is 537067521.
                 if (ex is WebException)
                 {
+                    // The cast assumes a ProtocolError always carries an HttpWebResponse.
+                    bool proxyAuth = ((WebException)ex).Status.Equals(WebExceptionStatus.ProtocolError)
+				        && ((HttpWebResponse)(((WebException)ex).Response)).StatusCode == HttpStatusCode.ProxyAuthenticationRequired;
                     OutputWebException((WebException)ex);
 
-                    // The cast assumes a ProtocolError always carries an HttpWebResponse.
-                    if (((WebException)ex).Status.Equals(WebExceptionStatus.ProtocolError)
-				        && ((HttpWebResponse)(((WebException)ex).Response)).StatusCode == HttpStatusCode.ProxyAuthenticationRequired)
+                    if (proxyAuth)
 				    {
                         S1CLCMLog.error(className_, Method, 2, 
                             537067522L, ex.ToString());
@@ -405,10 +406,11 @@ namespace com.pelvitia.mc.s1.cl
             {
                 if (ex is WebException)
                 {
+                    bool proxyAuth = ((WebException)ex).Status.Equals(WebExceptionStatus.ProtocolError)
+				        && ((HttpWebResponse)(((WebException)ex).Response)).StatusCode == HttpStatusCode.ProxyAuthenticationRequired;
                     OutputWebException((WebException)ex);
 
-                    if (((WebException)ex).Status.Equals(WebExceptionStatus.ProtocolError)
-				        && ((HttpWebResponse)(((WebException)ex).Response)).StatusCode == HttpStatusCode.ProxyAuthenticationRequired)
+                    if (proxyAuth)
 				    {
                         S1CLCMLog.error(className_, Method, 2, 
                             537067522L, ex.ToString());
