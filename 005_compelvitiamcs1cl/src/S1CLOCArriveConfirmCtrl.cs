@@ -94,8 +94,8 @@ namespace com.pelvitia.mc.s1.cl
                 tempUrl_ = TempUrl;
                 InitializeComponent();
                 // InitializeAsync is async void and gives control back at its first await. The
-                // constructor therefore finishes before the WebView2 core exists, and an
-                // S1CLOCException thrown inside it never reaches the catch blocks below.
+                // constructor therefore finishes before the WebView2 core exists, and a failure
+                // inside it is logged there and never reaches the catch blocks below.
                 InitializeAsync();
                 // Both modes are copied once at construction, so later changes in S1CLOCMainCtrl
                 // are not seen here.
@@ -169,7 +169,7 @@ namespace com.pelvitia.mc.s1.cl
                 string e0062 = "S1CLM0902E";
                 string strwebview2 = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0062];
                 S1CLCMLog.error(className_, methodName, 1, e0062, e.ToString());
-                throw new S1CLOCException(e0062, strwebview2);
+                errorCode_ = e0062;
             }
         }
 
@@ -350,7 +350,7 @@ namespace com.pelvitia.mc.s1.cl
                                 //Webビューのプロポーションが異なるため、
                                 //最小限の一時停止を入れることで解消している。
                                 System.Threading.Thread.Sleep(WAIT_TIME);
-                                this.webResult_.CoreWebView2.Navigate(tempHtmlPath_);
+                                this.webResult_.CoreWebView2.Navigate(new Uri(tempHtmlPath_).AbsoluteUri);
                                 // 送信ボタンを終了ボタンに変更
                                 btnOK_.Text = END_BUTTON;
                                 buttonEnable(true);
@@ -705,7 +705,7 @@ namespace com.pelvitia.mc.s1.cl
                             //Webビューのプロポーションが異なるため、
                             //最小限の一時停止を入れることで解消している。
                             System.Threading.Thread.Sleep(WAIT_TIME);
-                            this.webResult_.CoreWebView2.Navigate(tempHtmlPath_);
+                            this.webResult_.Source = new Uri(tempHtmlPath_);
                             // 送信ボタンを終了ボタンに変更
                             btnOK_.Text = END_BUTTON;
                             buttonEnable(true);
