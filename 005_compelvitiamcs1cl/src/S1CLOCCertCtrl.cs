@@ -159,9 +159,8 @@ namespace com.pelvitia.mc.s1.cl
                 {
                     MessageBox.Show(string.Format(MESSAGE, labUrlStr_.Text, ERRORCODE, Settings.Default.S1CLM0023E), Settings.Default.ErrorCtrl_Msg, MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
-                // In Load, unexpected errors end with No rather than Cancel. The caller should
-                // read ErrorCode to tell this apart from a user cancel.
-                DialogResult = DialogResult.No;
+                // In Load, unexpected errors end with Cancel, like every other error path.
+                DialogResult = DialogResult.Cancel;
                 errorCode_ = ERRORCODE;
                 Close();
                 return;
