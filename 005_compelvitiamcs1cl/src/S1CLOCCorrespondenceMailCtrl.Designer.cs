@@ -108,7 +108,7 @@ namespace com.pelvitia.mc.s1.cl
             this.txbMailText_.Multiline = true;
             this.txbMailText_.Name = "txbMailText_";
             this.txbMailText_.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
-            this.txbMailText_.Size = new System.Drawing.Size(382, 67);
+            this.txbMailText_.Size = new System.Drawing.Size(382, 37);
             this.txbMailText_.TabIndex = 12;
             // 
             // txbMailTitle_
