@@ -307,9 +307,9 @@ Friend Class FileUtil
                 New FileStream(astrFilePath, FileMode.Open, FileAccess.Read)
                 Dim lngFileLength As Long = fileStreamRead.Length
                 Dim byteFileRead(CType(lngFileLength - 1, Integer)) As Byte
-                Dim encryptor = rijndael.CreateDecryptor()
-                Using cryptoStreamWrite As New System.Security.Cryptography.CryptoStream(fileStreamRead, encryptor, System.Security.Cryptography.CryptoStreamMode.Read)
-                    cryptoStreamWrite.Read(byteFileRead, 0, byteFileRead.Length)
+                Dim decryptor = rijndael.CreateDecryptor()
+                Using cryptoStreamRead As New System.Security.Cryptography.CryptoStream(fileStreamRead, decryptor, System.Security.Cryptography.CryptoStreamMode.Read)
+                    cryptoStreamRead.Read(byteFileRead, 0, byteFileRead.Length)
 
                     Return byteFileRead
                 End Using

@@ -66,14 +66,14 @@ Friend Class OshiraseShutokuTableAdapter
 			Dim strFolderPath As String = ConstPath.GCstrOshiraseFolder
 			If FileUtil.FolderExists(strFolderPath, "情報") Then
 				'事業所のファイル
-				Dim HKfile As String = String.Format(ConstPath.GCstrOshiraseInfoFileName, "HJ" & strJigyoshoNo & "*")
+				Dim HJfile As String = String.Format(ConstPath.GCstrOshiraseInfoFileName, "HJ" & strJigyoshoNo & "*")
 				'代理人のファイル
-				Dim HJfile As String = String.Format(ConstPath.GCstrOshiraseInfoFileName, "HK" & strJigyoshoNo & "*")
+				Dim HKfile As String = String.Format(ConstPath.GCstrOshiraseInfoFileName, "HK" & strJigyoshoNo & "*")
 				'ファイル一覧を取得する
-				Dim fileListHJ As IList(Of String) = FileUtil.GetFiles(strFolderPath, HKfile, Me._dataTableName, True)
+				Dim fileListHJ As IList(Of String) = FileUtil.GetFiles(strFolderPath, HJfile, Me._dataTableName, True)
 				' The trailing "*" matches every file whose name starts with the prefix and
 				' number. HJ files are loaded before HK files.
-				Dim fileListHK As IList(Of String) = FileUtil.GetFiles(strFolderPath, HJfile, Me._dataTableName, True)
+				Dim fileListHK As IList(Of String) = FileUtil.GetFiles(strFolderPath, HKfile, Me._dataTableName, True)
 
 				Try
 					' Column names switch to their XML form for reading and are restored in

@@ -233,13 +233,13 @@ Public Class frmFukugou
         Dim filebt = My.Computer.FileSystem.ReadAllBytes(fukugoFilePath)
 
         'case2
-        Dim str_bufINRD As System.IO.Stream = New System.IO.MemoryStream(filebt)
+        Dim encryptedFileStream As System.IO.Stream = New System.IO.MemoryStream(filebt)
         Dim str_cryptedFilesDestDir As String = fukugosakiDir
 
         'APIファイル名＋/を結合して、API_Decodeを実行する。
         Dim result As New DensoSeikyuAPILibrary.ResultClass.FukugoResult()
         ' The destination folder is passed with a trailing backslash added.
-        result = DensoSeikyuAPILibrary.LogicClass.DecodeLogic.CallDecodeTool(str_bufINRD, str_cryptedFilesDestDir & "\")
+        result = DensoSeikyuAPILibrary.LogicClass.DecodeLogic.CallDecodeTool(encryptedFileStream, str_cryptedFilesDestDir & "\")
 
         '解凍に失敗 成功以外の場合は、処理を終了
         If result.result <> DensoSeikyuAPILibrary.Enum.Result.Success Then

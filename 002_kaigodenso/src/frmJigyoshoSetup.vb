@@ -500,7 +500,7 @@ Partial Public Class frmJigyoshoSetup
     ' 
     ' 備考  : 
     '---------------------------------------------
-    Private Sub movedgvRecord(dgv As DataGridView, trgtrdaddval As Integer, nxtrdaddval As Integer)
+    Private Sub movedgvRecord(dgv As DataGridView, sortDelta As Integer, neighbourSortDelta As Integer)
         Try
             ' The grid's DataSource is replaced further down. With the handler detached, that
             ' rebinding does not reload the edit fields. The Finally block reattaches the handler
@@ -524,7 +524,7 @@ Partial Public Class frmJigyoshoSetup
             Dim intNoSort As Integer = Convert.ToInt32(dr("sort"))
 
             '移動先レコードレコードを取得
-            cm.Position = cm.Position + trgtrdaddval
+            cm.Position = cm.Position + sortDelta
             Dim intNxtPos As Integer = cm.Position
             Console.WriteLine(String.Format("nowpos:{0},nextpost:{1}", intnowpos, intNxtPos))
 
@@ -537,7 +537,7 @@ Partial Public Class frmJigyoshoSetup
             ' The swap works only if the two rows hold consecutive sort values. For example, A=3
             ' and B=4: moving B up gives B=3 and A=4. btnUserRegist_Click renumbers 1..n, which
             ' restores this.
-            intNoSort = intNoSort + trgtrdaddval                    '移動元レコードのsortに移動量を加える
+            intNoSort = intNoSort + sortDelta                    '移動元レコードのsortに移動量を加える
 
             dr("sort") = Convert.ToString(intNoSort)
             ' After the Position change, Current is the neighbour row, which receives the opposite
@@ -545,18 +545,18 @@ Partial Public Class frmJigyoshoSetup
             drv = cm.Current
             dr = drv.Row
             Dim intNxtSort As Integer = Convert.ToInt32(dr("sort"))
-            intNxtSort = intNxtSort + nxtrdaddval                   '移動先レコードのsortに代入する
+            intNxtSort = intNxtSort + neighbourSortDelta                   '移動先レコードのsortに代入する
             dr("sort") = Convert.ToString(intNxtSort)
 
             'sort順に並べ替えたDataRow配列
-            Dim selectDataView As DataRow() = dgv.DataSource.Select(Nothing, "sort ASC").Clone
-            Dim ds As New DataTable
+            Dim sortedRows As DataRow() = dgv.DataSource.Select(Nothing, "sort ASC").Clone
+            Dim sortedTable As New DataTable
             ' Clone copies only the schema, and the rows are then imported in sorted order.
-            ds = dgv.DataSource.Clone
-            For Each dataview As DataRow In selectDataView
-                ds.ImportRow(dataview)
+            sortedTable = dgv.DataSource.Clone
+            For Each row As DataRow In sortedRows
+                sortedTable.ImportRow(row)
             Next
-            dgv.DataSource = ds
+            dgv.DataSource = sortedTable
 
             '選択行の変更
             For i As Integer = 0 To dgv.Rows.Count - 1
@@ -642,11 +642,11 @@ Partial Public Class frmJigyoshoSetup
                     For i1 As Object = 0 To dgvUser.DataSource.Rows.Count() - 1      'レコード件数繰り返し
 
                         '表示グリッド情報取得
-                        Dim users_user_id As String = dgvUser.DataSource.Rows(i1).Item("id")
+                        Dim rowId As String = dgvUser.DataSource.Rows(i1).Item("id")
                         '文字列に型変換
-                        Dim users_sort As String = Convert.ToString(intStart)
+                        Dim sortText As String = Convert.ToString(intStart)
 
-                        Dim trySQLCommand = String.Format("UPDATE {0} SET sort = {1} WHERE id = {2}", "m_users", users_sort, users_user_id)
+                        Dim trySQLCommand = String.Format("UPDATE {0} SET sort = {1} WHERE id = {2}", "m_users", sortText, rowId)
                         MyLogger.Info("[SQL] " & trySQLCommand)
 
                         'update用sqlを実行

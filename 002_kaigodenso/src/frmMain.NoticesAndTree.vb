@@ -9,7 +9,7 @@ Partial Public Class frmMain
     Private Function API_GetTuuchiBunshoList() As Boolean
         MyLogger.Info("[API_GetTuuchiBunshoList 通知文書一覧取得] : STRT")
         Try
-            Dim erroMsge As String = String.Empty
+            Dim errorMessage As String = String.Empty
             Dim jigyoshoBango As String = lblJigyoshoBango.Text
             ' Characters at index 2 and 3 of the login ID are taken as the prefecture number. A
             ' login ID shorter than four characters, such as the empty one left by init, throws
@@ -33,8 +33,8 @@ Partial Public Class frmMain
             MyLogger.Info(String.Format("jigyoshoBango:{0}, seikyusakiTodofukenBango:{1}, shoritaishoNengetsu]{2}", jigyoshoBango, seikyusakiTodofukenBango, shoriTaishoNengetsu))
 
             Dim userid As String = lblLoginID.Text
-            Dim isUpdate As Boolean = False
-            Dim isSelectedAll As Boolean = applySilentMode()
+            Dim userIdDisableFlag As Boolean = False
+            Dim silentResult As Boolean = applySilentMode()
 
             MyLogger.Info("[API_GetTuuchiBunshoList 通知文書一覧取得処理の呼び出し ] STR")
             Dim tsuchiBunshoResult As New ResultClass.TsuchiBunshoListResult()
@@ -44,17 +44,17 @@ Partial Public Class frmMain
             tsuchiBunshoResult = LogicClass.TsuchiBunshoLogic.GetTsuchiBunshoIchiran(jigyoshoBango,
                                                                        seikyusakiTodofukenBango, Nothing,
                                                                        shoriTaishoNengetsu,
-                                                                       userid, isUpdate)
+                                                                       userid, userIdDisableFlag)
             MyLogger.Info(String.Format("GetTsuchiBunshoIchiran END"))
             MyLogger.Info("[API_GetTuuchiBunshoList 通知文書一覧取得処理の呼び出し ] END")
             MyLogger.Info("[API_GetTuuchiBunshoList 通知文書一覧取得の戻り値を取得します。 ] STR")
             '戻り値の結果(result)が1（成功）かをチェックする
             If tsuchiBunshoResult.result <> [Enum].Result.success Then
-                erroMsge = "処理結果：" + tsuchiBunshoResult.result.ToString() + vbCrLf +
+                errorMessage = "処理結果：" + tsuchiBunshoResult.result.ToString() + vbCrLf +
                            "メッセージID：" + tsuchiBunshoResult.messageId + vbCrLf +
                            "メッセージ：" + tsuchiBunshoResult.message
 
-                MyLogger.Info("[通知文書一覧取得] :" + erroMsge)
+                MyLogger.Info("[通知文書一覧取得] :" + errorMessage)
                 Return False
             End If
             MyLogger.Info("[API_GetTuuchiBunshoList 通知文書一覧取得の戻り値を取得します。 ] END")
@@ -111,7 +111,7 @@ Partial Public Class frmMain
     Private Function API_TuuchiBunsho_Download() As Boolean
         MyLogger.Info("[API_TuuchiBunsho_Download 通知文書ダウンロード] : STRT")
         Try
-            Dim erroMsge As String = String.Empty
+            Dim errorMessage As String = String.Empty
             Dim jigyoshoBango As String = lblJigyoshoBango.Text
             Dim seikyusakiTodofukenBango As String = lblLoginID.Text.Substring(2, 2)
             Dim tsuchiBunshoList As New List(Of String)
@@ -131,7 +131,7 @@ Partial Public Class frmMain
                 Next
                 Dim userid As String = lblLoginID.Text
 
-                Dim isUpdate As Boolean = False
+                Dim userIdDisableFlag As Boolean = False
                 Dim tsuchiBunshoFileResult As New ResultClass.TsuchiBunshoFileResult
                 MyLogger.Info("[API_TuuchiBunsho_Download GetTsuchiBunshoFile]  STRT")
                 ' All checked numbers go in one call, and the result carries one file name and one
@@ -139,16 +139,16 @@ Partial Public Class frmMain
                 tsuchiBunshoFileResult = LogicClass.TsuchiBunshoLogic.GetTsuchiBunshoFile(
                                                         jigyoshoBango, seikyusakiTodofukenBango,
                                                         tsuchiBunshoList,
-                                                        userid, isUpdate)
+                                                        userid, userIdDisableFlag)
                 MyLogger.Info("[API_TuuchiBunsho_Download GetTsuchiBunshoFile]  END")
                 MyLogger.Info("[API_TuuchiBunsho_Download 通知文書ファイルダウンロードの戻り値を取得します。]  STRT")
                 '戻り値の結果(result)が1（成功）かをチェックする
                 If tsuchiBunshoFileResult.result <> [Enum].Result.success Then
-                    erroMsge = "処理結果：" + tsuchiBunshoFileResult.result.ToString() + vbCrLf +
+                    errorMessage = "処理結果：" + tsuchiBunshoFileResult.result.ToString() + vbCrLf +
                                "メッセージID：" + tsuchiBunshoFileResult.messageId + vbCrLf +
                                "メッセージ：" + tsuchiBunshoFileResult.message
 
-                    MyLogger.Info("[通知文書一覧取得] :" + erroMsge)
+                    MyLogger.Info("[通知文書一覧取得] :" + errorMessage)
                     Return False
                 End If
                 MyLogger.Info("[API_TuuchiBunsho_Download 通知文書ファイルダウンロードの戻り値を取得します。]  END")

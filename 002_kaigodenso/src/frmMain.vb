@@ -50,8 +50,8 @@ Partial Public Class frmMain
         Dim PrefectureNo As String = lblLoginID.Text.Substring(2, 2)
         'ユーザーID
         Dim userId As String = lblLoginID.Text
-        'comp区分
-        Dim comp As Boolean = True
+        'ユーザID編集不可フラグ
+        Dim userIdDisableFlag As Boolean = True
         '送信処理可否
         Dim IsShomeiSoushinShoriKahi As Boolean = False
         Dim message As String = String.Empty
@@ -109,7 +109,7 @@ Partial Public Class frmMain
                                                                                                        PrefectureNo, _
                                                                                                        filePath, _
                                                                                                        userId, _
-                                                                                                       comp)
+                                                                                                       userIdDisableFlag)
 
 
                 '戻された結果を記録する

@@ -146,17 +146,17 @@ Public Class frmTorikeshiKekka
 
             Dim fileBinary As Byte() = Nothing
             ' A VB array bound is the upper index, so this buffer holds 32769 bytes.
-            Dim readByt As Byte() = New Byte(32768) {}
+            Dim buffer As Byte() = New Byte(32768) {}
 
             Using torikeshiKekka_fileStream
                 Using memoryStream As New System.IO.MemoryStream()
 
                     While (True)
-                        ' Read may return fewer bytes than asked, so only StreamData bytes are
+                        ' Read may return fewer bytes than asked, so only readSize bytes are
                         ' copied; 0 means end of stream.
-                        Dim StreamData As Integer = torikeshiKekka_fileStream.Read(readByt, 0, readByt.Length)
-                        If StreamData > 0 Then
-                            memoryStream.Write(readByt, 0, StreamData)
+                        Dim readSize As Integer = torikeshiKekka_fileStream.Read(buffer, 0, buffer.Length)
+                        If readSize > 0 Then
+                            memoryStream.Write(buffer, 0, readSize)
                         Else
                             Exit While
                         End If

@@ -133,7 +133,7 @@ Namespace LogicClass
                                                ByVal systemTime As String,
                                                ByVal fukugoFile As Stream) _
                                                 As String
-            Dim emcrByteArrayFile As Byte() = Nothing
+            Dim encryptedBytes As Byte() = Nothing
             ' Dim with an upper bound of 32768 gives 32769 bytes. Read uses Length, so the exact
             ' size does not affect the copy.
             Dim bytBuffer(32768) As Byte     ' 32KB バッファ
@@ -155,7 +155,7 @@ Namespace LogicClass
                         ms.Write(bytBuffer, 0, intByteSize)
                     Loop
 
-                    emcrByteArrayFile = ms.ToArray
+                    encryptedBytes = ms.ToArray
                 End Using
             End Using
 
@@ -163,7 +163,7 @@ Namespace LogicClass
             ' milliseconds, so 15 to 17 characters. For example, 14 digits followed by 7 ms gives
             ' a 15-character name before .kcps.
             Dim strEncFilePath As String = Path.Combine(strTempPathForDec, systemTime & ".kcps")
-            FileUtil.CreateFile(strEncFilePath, emcrByteArrayFile, "情報")
+            FileUtil.CreateFile(strEncFilePath, encryptedBytes, "情報")
 
             Return strEncFilePath
         End Function

@@ -498,8 +498,8 @@ Public Class SendShomeiLogic
         Dim seikyuInfoDataSet As SeikyuInfoDataSet = New SeikyuInfoDataSet(seikyuInfoDefinitionDataSet, seikyuInfoDefinitionFileName)
         ' A False return from ReadXML means the load failed. The exception is caught by
         ' PrivateSendShomeiJoho and reported as a system error.
-        Dim isFalseLoad As Boolean = seikyuInfoDataSet.ReadXML()
-        If Not isFalseLoad Then
+        Dim isLoaded As Boolean = seikyuInfoDataSet.ReadXML()
+        If Not isLoaded Then
             Throw New DataAccessException("請求情報定義ファイルの読み込みに失敗しました", False)
         End If
 
