@@ -24,18 +24,18 @@ Friend Class ConstSend
     ''' "Define.xml.enc". Keep each pair in step if either one changes.
     ''' </summary>
     Friend Const GCXmlDefineXMLName As String = "Define.xml"
-    Friend Const GCXmlDefineEncXMLNmae As String = "Define.xml.enc"
+    Friend Const GCXmlDefineEncXMLName As String = "Define.xml.enc"
     Friend Const GCstrFileNameDummy As String = "Dummy.enc"
     Friend Const GCXmlTargetXMLName As String = "TargetList.xml"
-    Friend Const GCXmlTargetEncXMLNmae As String = "TargetList.xml.enc"
+    Friend Const GCXmlTargetEncXMLName As String = "TargetList.xml.enc"
     Friend Const GCXmlLoginInfoXMLName As String = "LoginInfo.xml"
-    Friend Const GCXmlLoginInfoEncXMLNmae As String = "LoginInfo.xml.enc"
+    Friend Const GCXmlLoginInfoEncXMLName As String = "LoginInfo.xml.enc"
     ''' <summary>
     ''' Unlike the other pairs, this plain name has no ".xml" extension, so its encrypted name is
     ''' "ProxyInfo.enc".
     ''' </summary>
     Friend Const GCXmlProxyInfoXMLName As String = "ProxyInfo"
-    Friend Const GCXmlProxyInfoEncXMLNmae As String = "ProxyInfo.enc"
+    Friend Const GCXmlProxyInfoEncXMLName As String = "ProxyInfo.enc"
     Friend Const GCstrKeyFileName As String = "Key.dat"
     Friend Const GCstrErrorFileName As String = "ErrorInfo.xml"
 
@@ -100,24 +100,24 @@ Friend Class ConstSend
     Friend Const GCstrErrorInfoMessage As String = "エラーメッセージ"
 
     '電子請求システムから返却されるHtml。
-    Friend Const GCstrReglexHtmlBase64Key As String = "HTMLData"
+    Friend Const GCstrRegexHtmlBase64Key As String = "HTMLData"
     ''' <summary>
     ''' The lazy ".*?" stops at the first closing gamenHtml tag, so each match holds exactly one
     ''' block. Without RegexOptions.Singleline, "." does not match a line break, and a value split
     ''' over several lines is not matched. For example, "&lt;gamenHtml&gt;abc&lt;/gamenHtml&gt;"
-    ''' yields group HTMLData = "abc". The group name is built from GCstrReglexHtmlBase64Key, so
+    ''' yields group HTMLData = "abc". The group name is built from GCstrRegexHtmlBase64Key, so
     ''' renaming the key also renames the group.
     ''' </summary>
-    Friend Const GCstrReglexHtmlBase64 As String = "<gamenHtml>(?<" + GCstrReglexHtmlBase64Key + ">.*?)</gamenHtml>"
+    Friend Const GCstrRegexHtmlBase64 As String = "<gamenHtml>(?<" + GCstrRegexHtmlBase64Key + ">.*?)</gamenHtml>"
 
     ''' <summary>
-    ''' These keys are meant for GCstrReglexHtmlFormat, where each one becomes both the hidden field
+    ''' These keys are meant for GCstrRegexHtmlFormat, where each one becomes both the hidden field
     ''' name and the regex group name.
     ''' </summary>
-    Friend Const GCstrReglexHtmlKeyTotatsuBango As String = "toutatsuBangou" '到達番号
-    Friend Const GCstrReglexHtmlKeyTotatsuNichiji As String = "toutatsuNichiji" '到達日時
-    Friend Const GCstrReglexHtmlKeyMessageID As String = "messageID"
-    Friend Const GCstrReglexHtmlKeyMessageNaiyou As String = "messageNaiyou"
+    Friend Const GCstrRegexHtmlKeyTotatsuBango As String = "toutatsuBangou" '到達番号
+    Friend Const GCstrRegexHtmlKeyTotatsuNichiji As String = "toutatsuNichiji" '到達日時
+    Friend Const GCstrRegexHtmlKeyMessageID As String = "messageID"
+    Friend Const GCstrRegexHtmlKeyMessageNaiyou As String = "messageNaiyou"
 
     ''' <summary>
     ''' Filled with String.Format, where {0} is both the name attribute and the group name. For
@@ -126,7 +126,7 @@ Friend Class ConstSend
     ''' '&gt;' to follow the value's closing quote directly. The key must be a valid group name and
     ''' must contain no regex metacharacters. Doubled quotes are the VB escape for a single quote.
     ''' </summary>
-    Friend Const GCstrReglexHtmlFormat As String = "<input type=""hidden"" name=""{0}"".*? value=""(?<{0}>.*?)"">"
+    Friend Const GCstrRegexHtmlFormat As String = "<input type=""hidden"" name=""{0}"".*? value=""(?<{0}>.*?)"">"
 
     'LoginInfo.xmlのXMLタグ情報。
     Friend Const GCstrLoginInfoXmlTag01Start As String = "<ログイン情報>"

@@ -18,7 +18,7 @@ Friend Class CsvUtil
     ''' </summary>
     ''' <param name="astrReadPath">調査するCSVのパス</param>
     ''' <returns>True:すべてシフトJIS False:シフトJISではないバイト列がある</returns>
-    Friend Shared Function IsSiftJIS(ByVal astrReadPath As String) As Boolean
+    Friend Shared Function IsShiftJIS(ByVal astrReadPath As String) As Boolean
 
         ' Starts True, so an empty file counts as Shift-JIS.
         Dim result As Boolean = True

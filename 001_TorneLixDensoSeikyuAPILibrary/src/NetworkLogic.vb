@@ -255,32 +255,32 @@ Namespace Common
                 ConstSend.GCstrLoginInfoXmlTag03Start & XmlUtil.ConvertEscapeString(password) & ConstSend.GCstrLoginInfoXmlTag03End &
                 ConstSend.GCstrLoginInfoXmlTag04Start & If(userIdDisableFlag, "TRUE", "FALSE") & ConstSend.GCstrLoginInfoXmlTag04End &
                 ConstSend.GCstrLoginInfoXmlTag01End
-            WriteClientFile(folder, ConstSend.GCXmlDefineEncXMLNmae, secretKey, CreateDefineXml(jigyoshoNo, todofukenNo, soshinFilePathList, shoriTaishoNengetsu, seikyuKubun, serviceTeikyoNengetsuList, shoruiMeiCountDic, dataShubetsuHaveDic, version))
-            WriteClientFile(folder, ConstSend.GCXmlTargetEncXMLNmae, secretKey, targetXml.ToString)
-            WriteClientFile(folder, ConstSend.GCXmlLoginInfoEncXMLNmae, secretKey, loginXml)
+            WriteClientFile(folder, ConstSend.GCXmlDefineEncXMLName, secretKey, CreateDefineXml(jigyoshoNo, todofukenNo, soshinFilePathList, shoriTaishoNengetsu, seikyuKubun, serviceTeikyoNengetsuList, shoruiMeiCountDic, dataShubetsuHaveDic, version))
+            WriteClientFile(folder, ConstSend.GCXmlTargetEncXMLName, secretKey, targetXml.ToString)
+            WriteClientFile(folder, ConstSend.GCXmlLoginInfoEncXMLName, secretKey, loginXml)
             Dim hasProxyInfo As Boolean = FileUtil.FileExists(ConstPath.GCstrInnerProxyInfoFile, "情報")
             If hasProxyInfo Then
-                WriteClientFile(folder, ConstSend.GCXmlProxyInfoEncXMLNmae, secretKey, FileUtil.ReadFile(ConstPath.GCstrInnerProxyInfoFile))
+                WriteClientFile(folder, ConstSend.GCXmlProxyInfoEncXMLName, secretKey, FileUtil.ReadFile(ConstPath.GCstrInnerProxyInfoFile))
             End If
             WriteClientFile(folder, ConstSend.GCstrFileNameDummy, secretKey, String.Empty)
 
             '起動パラメタ
             Dim paramXml As New StringBuilder(ConstSend.GCstrParameterXmlTag13Start)
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag01Start, Path.Combine(folder, ConstSend.GCstrFileNameDummy), ConstSend.GCstrParameterXmlTag01End))
-            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag02Start, Path.Combine(folder, ConstSend.GCXmlDefineEncXMLNmae), ConstSend.GCstrParameterXmlTag02End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag02Start, Path.Combine(folder, ConstSend.GCXmlDefineEncXMLName), ConstSend.GCstrParameterXmlTag02End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag03Start, Path.Combine(folder, ConstSend.GCstrKeyFileName), ConstSend.GCstrParameterXmlTag03End))
-            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag04Start, Path.Combine(folder, ConstSend.GCXmlTargetEncXMLNmae), ConstSend.GCstrParameterXmlTag04End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag04Start, Path.Combine(folder, ConstSend.GCXmlTargetEncXMLName), ConstSend.GCstrParameterXmlTag04End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag07Start, todofukenNo, ConstSend.GCstrParameterXmlTag07End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag08Start, ConstSend.GCstrTetsudukiID, ConstSend.GCstrParameterXmlTag08End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag09Start, ConstSend.GCstrProcedureVersion01, ConstSend.GCstrParameterXmlTag09End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag10Start, ConstSend.GCstrProcedureVersion02, ConstSend.GCstrParameterXmlTag10End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag11Start, ConstSend.GCstrRenkeiShubetsu, ConstSend.GCstrParameterXmlTag11End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag12Start, Path.Combine(folder, ConstSend.GCstrS1CLClientResultFileName), ConstSend.GCstrParameterXmlTag12End))
-            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag14Start, Path.Combine(folder, ConstSend.GCXmlLoginInfoEncXMLNmae), ConstSend.GCstrParameterXmlTag14End))
+            paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag14Start, Path.Combine(folder, ConstSend.GCXmlLoginInfoEncXMLName), ConstSend.GCstrParameterXmlTag14End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag15Start, Path.Combine(folder, ConstSend.GCstrS1CLClientResultShomeiToolFileName), ConstSend.GCstrParameterXmlTag15End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag16Start, Path.Combine(folder, ConstSend.GCstrS1CLClientResultSeikyuUketsukeEncFileName), ConstSend.GCstrParameterXmlTag16End))
             If hasProxyInfo Then
-                paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag17Start, Path.Combine(folder, ConstSend.GCXmlProxyInfoEncXMLNmae), ConstSend.GCstrParameterXmlTag17End))
+                paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag17Start, Path.Combine(folder, ConstSend.GCXmlProxyInfoEncXMLName), ConstSend.GCstrParameterXmlTag17End))
             End If
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag18Start, ConstNetwork.URL, ConstSend.GCstrParameterXmlTag18End))
             paramXml.Append(ParameterElement(ConstSend.GCstrParameterXmlTag19Start, Path.Combine(folder, ConstSend.GCstrErrorFileName), ConstSend.GCstrParameterXmlTag19End))
@@ -429,14 +429,14 @@ Namespace Common
             Dim uketsukeResultPath As String = Path.Combine(folder, ConstSend.GCstrS1CLClientResultSeikyuUketsukeEncFileName)
             If ExistsClientFile(uketsukeResultPath) Then
                 Dim uketsukeResult As String = Encoding.UTF8.GetString(DecryptFromClient(secretKey, File.ReadAllBytes(uketsukeResultPath)))
-                Dim htmlMatch As Match = Regex.Match(uketsukeResult, ConstSend.GCstrReglexHtmlBase64)
+                Dim htmlMatch As Match = Regex.Match(uketsukeResult, ConstSend.GCstrRegexHtmlBase64)
                 If htmlMatch.Success Then
-                    Dim html As Byte() = Convert.FromBase64String(htmlMatch.Groups(ConstSend.GCstrReglexHtmlBase64Key).Value)
+                    Dim html As Byte() = Convert.FromBase64String(htmlMatch.Groups(ConstSend.GCstrRegexHtmlBase64Key).Value)
                     Dim htmlText As String = Encoding.UTF8.GetString(html)
-                    result.arriveNo = HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyTotatsuBango)
-                    DateTime.TryParseExact(HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyTotatsuNichiji), "yyyyMMddHHmmss", Nothing, DateTimeStyles.None, result.arriveDate)
-                    result.messageId = HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyMessageID)
-                    result.message = HiddenValue(htmlText, ConstSend.GCstrReglexHtmlKeyMessageNaiyou)
+                    result.arriveNo = HiddenValue(htmlText, ConstSend.GCstrRegexHtmlKeyTotatsuBango)
+                    DateTime.TryParseExact(HiddenValue(htmlText, ConstSend.GCstrRegexHtmlKeyTotatsuNichiji), "yyyyMMddHHmmss", Nothing, DateTimeStyles.None, result.arriveDate)
+                    result.messageId = HiddenValue(htmlText, ConstSend.GCstrRegexHtmlKeyMessageID)
+                    result.message = HiddenValue(htmlText, ConstSend.GCstrRegexHtmlKeyMessageNaiyou)
                     If SilentModeManager.silentModeFlag Then
                         SilentModeManager.additionalData = New MemoryStream(html)
                     End If
@@ -475,7 +475,7 @@ Namespace Common
         ''' 画面HTMLの隠し項目の値(無ければNothing)
         ''' </summary>
         Private Shared Function HiddenValue(ByVal html As String, ByVal key As String) As String
-            Dim hiddenMatch As Match = Regex.Match(html, String.Format(ConstSend.GCstrReglexHtmlFormat, key))
+            Dim hiddenMatch As Match = Regex.Match(html, String.Format(ConstSend.GCstrRegexHtmlFormat, key))
             Return If(hiddenMatch.Success, WebUtility.HtmlDecode(hiddenMatch.Groups(key).Value), Nothing)
         End Function
 

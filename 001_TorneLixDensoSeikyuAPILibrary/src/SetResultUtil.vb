@@ -271,7 +271,7 @@ Friend Class SetResultUtil
     ''' <param name="strBase64">Base64</param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Shared Function ConvertStraemFromBase64(ByVal strBase64 As String) As IO.MemoryStream
+    Private Shared Function ConvertStreamFromBase64(ByVal strBase64 As String) As IO.MemoryStream
 
         ' Invalid Base64 throws FormatException, and Nothing throws ArgumentNullException. The
         ' stream wraps the decoded array and starts at position 0.
@@ -356,7 +356,7 @@ Friend Class SetResultUtil
             ' stay unset.
             If shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou.Rows.Count <> 0 Then
                 Dim base64String As String = shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou(0).ShomeiTenkenKekkaFile
-                Dim stream As IO.MemoryStream = ConvertStraemFromBase64(base64String)
+                Dim stream As IO.MemoryStream = ConvertStreamFromBase64(base64String)
                 resultClass.tenkenKekka = stream
                 resultClass.tenkenKekkaFileName = shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou(0).ShomeiTenkenKekkaFileName
             End If
@@ -398,7 +398,7 @@ Friend Class SetResultUtil
 
                     If String.IsNullOrEmpty(torikeshiKekkaInfo.ShomeiTorikeshiKekkaFile) = False Then
                         Dim base64String As String = torikeshiKekkaInfo.ShomeiTorikeshiKekkaFile
-                        Dim stream As IO.MemoryStream = ConvertStraemFromBase64(base64String)
+                        Dim stream As IO.MemoryStream = ConvertStreamFromBase64(base64String)
                         torikeshiKekkaInfoDataClass.torikeshiKekka = stream
                     End If
 
@@ -468,7 +468,7 @@ Friend Class SetResultUtil
             Dim tsuchiFileRow As DataSetLibrary.TsuchiBunshoFileDownloadDataSet.TsuuchiBunshoFileJouhouRow = tsuchiBunshoFileDownloadDataSet.TsuuchiBunshoFileJouhou(0)
 
             '通知文書ファイル
-            resultClass.tsuchiBunshoFile = ConvertStraemFromBase64(tsuchiFileRow.TsuuchiBunshoFile)
+            resultClass.tsuchiBunshoFile = ConvertStreamFromBase64(tsuchiFileRow.TsuuchiBunshoFile)
             resultClass.tsuchiBunshoFileName = tsuchiFileRow.TsuuchiBunshoFileName
         End If
 
@@ -1079,7 +1079,7 @@ Friend Class SetResultUtil
             ' and the update time is optional.
             Dim downloadfile As DataSetLibrary.ShiteiFileDownloadDataSet.DownloadFileJouhouRow = shiteiFileDownloadDataSet.DownloadFileJouhou(0)
             If downloadfile.IsDownloadFileNull = False AndAlso String.IsNullOrWhiteSpace(downloadfile.DownloadFile) = False Then
-                resultClass.file = ConvertStraemFromBase64(downloadfile.DownloadFile)
+                resultClass.file = ConvertStreamFromBase64(downloadfile.DownloadFile)
                 resultClass.fileName = downloadfile.DownloadFileMei
                 If String.IsNullOrWhiteSpace(downloadfile.KoushinNichiji) = False Then
                     resultClass.updateDate = Date.ParseExact(downloadfile.KoushinNichiji, "yyyyMMddHHmmss", Nothing)

@@ -23,9 +23,9 @@ Public Class ClaimCsvRulesTests
     Public Sub OnlyShiftJisFilesPass()
         Const line As String = "1,介護給付費請求書,テスト" & vbCrLf
         File.WriteAllText(csvPath, line, Encoding.GetEncoding("Shift_JIS"))
-        Assert.True(CsvUtil.IsSiftJIS(csvPath))
+        Assert.True(CsvUtil.IsShiftJIS(csvPath))
         File.WriteAllText(csvPath, line, New UTF8Encoding(False))
-        Assert.False(CsvUtil.IsSiftJIS(csvPath))
+        Assert.False(CsvUtil.IsShiftJIS(csvPath))
     End Sub
 
     <Fact>

@@ -20,25 +20,25 @@ Public Class SendShomeiLogic
 
     Private Const MIN_COUNT As Integer = 3
 
-    Private Const FIRST_RECODE As String = "1"
-    Private Const MID_RECODE As String = "2"
-    Private Const LAST_RECODE As String = "3"
+    Private Const FIRST_RECORD As String = "1"
+    Private Const MID_RECORD As String = "2"
+    Private Const LAST_RECORD As String = "3"
 
-    Private Const CONTROL_RECODE_COUNT As Integer = 12
+    Private Const CONTROL_RECORD_COUNT As Integer = 12
 
-    Private Const RECODE_SHUBETSU_ZERO As String = "0"
+    Private Const RECORD_SHUBETSU_ZERO As String = "0"
 
     Private Const REQUIRED_STRING As String = "True"
 
-    Private Const RECODE_SHUBETSU_COLUMN_NO As Integer = 1
+    Private Const RECORD_SHUBETSU_COLUMN_NO As Integer = 1
     Private Const DATA_SHUBETSU_COLUMN_NO As Integer = 5
     Private Const JIGYOSHI_BANGO_COLUMN_NO As Integer = 8
     Private Const SHORI_TAISHO_NENGETSU_COLUMN_NO As Integer = 11
     Private Const FILE_KANRI_NO_COLUMN_NO As Integer = 12
     Private Const KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO As Integer = 3
-    Private Const RECODE_SHUBETSU_CODE_COLUMN_NO As Integer = 4
+    Private Const RECORD_SHUBETSU_CODE_COLUMN_NO As Integer = 4
 
-    Private Const CONTROL_RECODE_ROW_NO As Integer = 1
+    Private Const CONTROL_RECORD_ROW_NO As Integer = 1
 
     ''' <summary>
     ''' This is replaced at the start of every check and filled by ReadSeikyuInfoFile. All
@@ -530,26 +530,26 @@ Public Class SendShomeiLogic
 
             '制御レコードのチェックを行う
             'A-7-4-2
-            If Not CheckControlRecodeCount(csvList(0), soshinFilePath, resultClass) Then
+            If Not CheckControlRecordCount(csvList(0), soshinFilePath, resultClass) Then
                 Return resultClass
             End If
 
             '制御レコード項目のチェックを行う
             'A-7-4-3
-            If Not CheckControlRecodeKomoku(csvList(0), soshinFilePath, jigyoshoBango, resultClass) Then
+            If Not CheckControlRecordKomoku(csvList(0), soshinFilePath, jigyoshoBango, resultClass) Then
                 Return resultClass
             End If
 
             'A-7-4-4
             'データレコード行数のチェックを行う
             '１つのファイルに１～複数のデータレコードが設定されていることを想定する
-            If Not CheckDataRecodeForm(csvList, soshinFilePath, resultClass) Then
+            If Not CheckDataRecordForm(csvList, soshinFilePath, resultClass) Then
                 Return resultClass
             End If
 
             'A-7-4-5
             '請求情報定義ファイル情報にて、必須性、桁数チェックを行う
-            If Not CheckDataRecodeKomoku(csvList, soshinFilePath, serviceTeikyoNengetsuList, resultClass) Then
+            If Not CheckDataRecordKomoku(csvList, soshinFilePath, serviceTeikyoNengetsuList, resultClass) Then
                 Return resultClass
             End If
 
@@ -565,7 +565,7 @@ Public Class SendShomeiLogic
 
     ''' <summary>
     ''' replaceStr fills the {0} placeholder in the message label, for example "12" in
-    ''' CheckControlRecodeCount. An omitted row or column becomes 0.
+    ''' CheckControlRecordCount. An omitted row or column becomes 0.
     ''' </summary>
     Private Shared Sub SetResult(ByVal resultClass As SeikyuuJouhouCheckResult, ByVal errorCode As MessageID, ByVal soshinFilePath As String, Optional ByVal replaceStr As String = Nothing, Optional ByVal rowNo As Integer = Nothing, Optional ByVal columnNo As Integer = Nothing)
         Dim seikyuCheckErrorInfo As New SeikyuCheckErrorInfo
@@ -588,7 +588,7 @@ Public Class SendShomeiLogic
     ''' <remarks></remarks>
     Private Shared Function CheckIsShiftJIS(ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         '符号化方式判定
-        If Not CsvUtil.IsSiftJIS(soshinFilePath) Then
+        If Not CsvUtil.IsShiftJIS(soshinFilePath) Then
             '符号化方式がShiftjisでない
             SetResult(resultClass, MessageID.S1DSM4013E, soshinFilePath)
             Return False
@@ -610,12 +610,12 @@ Public Class SendShomeiLogic
 
         '送信ファイルの形式エラー（行数）
         ' ファイルの行数が 3行未満
-        If Not CheckRecodeCount(csvList, soshinFilePath, resultClass) Then
+        If Not CheckRecordCount(csvList, soshinFilePath, resultClass) Then
             Return False
         End If
 
         '送信ファイルの形式エラー（レコード種別のチェック）
-        If Not CheckRecodeShubetsu(csvList, soshinFilePath, resultClass) Then
+        If Not CheckRecordShubetsu(csvList, soshinFilePath, resultClass) Then
             Return False
         End If
 
@@ -623,7 +623,7 @@ Public Class SendShomeiLogic
 
     End Function
 
-    Private Shared Function CheckRecodeCount(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckRecordCount(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         ' With fewer than 3 rows there cannot be a control record, at least one data record and an
         ' end record.
         If csvList.Count < MIN_COUNT Then
@@ -633,7 +633,7 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    Private Shared Function CheckRecodeShubetsu(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckRecordShubetsu(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         '1行目に制御レコードであることのチェック（レコード種別が'1'であること）
         '２行目～最終行ひとつ前までがデータレコードであることのチェック（レコード種別が'2'であること）
         '最終行のレコード種別が'3'であることのチェック
@@ -644,18 +644,18 @@ Public Class SendShomeiLogic
         For i As Integer = 0 To csvList.Count - 1
             rowNo = i + 1
             If i = 0 Then
-                If Not csvList(i)(columnNo) = FIRST_RECODE Then
-                    SetResult(resultClass, MessageID.S1DSM4002E, soshinFilePath, Nothing, rowNo, RECODE_SHUBETSU_COLUMN_NO)
+                If Not csvList(i)(columnNo) = FIRST_RECORD Then
+                    SetResult(resultClass, MessageID.S1DSM4002E, soshinFilePath, Nothing, rowNo, RECORD_SHUBETSU_COLUMN_NO)
                     Return False
                 End If
             ElseIf i = csvList.Count - 1 Then
-                If Not csvList(i)(columnNo) = LAST_RECODE Then
-                    SetResult(resultClass, MessageID.S1DSM4002E, soshinFilePath, Nothing, rowNo, RECODE_SHUBETSU_COLUMN_NO)
+                If Not csvList(i)(columnNo) = LAST_RECORD Then
+                    SetResult(resultClass, MessageID.S1DSM4002E, soshinFilePath, Nothing, rowNo, RECORD_SHUBETSU_COLUMN_NO)
                     Return False
                 End If
             Else
-                If Not csvList(i)(columnNo) = MID_RECODE Then
-                    SetResult(resultClass, MessageID.S1DSM4002E, soshinFilePath, Nothing, rowNo, RECODE_SHUBETSU_COLUMN_NO)
+                If Not csvList(i)(columnNo) = MID_RECORD Then
+                    SetResult(resultClass, MessageID.S1DSM4002E, soshinFilePath, Nothing, rowNo, RECORD_SHUBETSU_COLUMN_NO)
                     Return False
                 End If
             End If
@@ -664,11 +664,11 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    Private Shared Function CheckControlRecodeCount(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckControlRecordCount(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         ' Exactly 12 columns are required. This guarantees that every fixed column index read by
         ' the control-record checks, up to column 12, exists.
-        If Not controlRecode.Count = CONTROL_RECODE_COUNT Then
-            SetResult(resultClass, MessageID.S1DSM4004E, soshinFilePath, CONTROL_RECODE_COUNT.ToString, CONTROL_RECODE_ROW_NO)
+        If Not controlRecord.Count = CONTROL_RECORD_COUNT Then
+            SetResult(resultClass, MessageID.S1DSM4004E, soshinFilePath, CONTROL_RECORD_COUNT.ToString, CONTROL_RECORD_ROW_NO)
             Return False
         End If
 
@@ -678,51 +678,51 @@ Public Class SendShomeiLogic
     ''' <summary>
     ''' 制御レコードチェック
     ''' </summary>
-    ''' <param name="controlRecode"></param>
+    ''' <param name="controlRecord"></param>
     ''' <param name="soshinFilePath"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Shared Function CheckControlRecodeKomoku(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal jigyoshoBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckControlRecordKomoku(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal jigyoshoBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         ' The order matters. Blank checks come before the format and lookup checks, and
         ' CheckGetDataShubetsu must run before the data records are checked.
-        If Not CheckBlankControlRecode(controlRecode, soshinFilePath, resultClass) Then
+        If Not CheckBlankControlRecord(controlRecord, soshinFilePath, resultClass) Then
             Return False
         End If
 
-        If Not CheckFormControlRecode(controlRecode, soshinFilePath, resultClass) Then
+        If Not CheckFormControlRecord(controlRecord, soshinFilePath, resultClass) Then
             Return False
         End If
 
-        If Not CheckGetDataShubetsu(controlRecode, soshinFilePath, resultClass) Then
+        If Not CheckGetDataShubetsu(controlRecord, soshinFilePath, resultClass) Then
             Return False
         End If
 
-        If Not CheckControlRecodeJigyoshoNo(controlRecode, soshinFilePath, jigyoshoBango, resultClass) Then
+        If Not CheckControlRecordJigyoshoNo(controlRecord, soshinFilePath, jigyoshoBango, resultClass) Then
             Return False
         End If
 
 
-        If Not CheckControlRecodeShoriTaishoNengetsu(controlRecode, soshinFilePath, resultClass) Then
+        If Not CheckControlRecordShoriTaishoNengetsu(controlRecord, soshinFilePath, resultClass) Then
             Return False
         End If
 
-        If Not CheckControlRecodeFileKanriBango(controlRecode, soshinFilePath, resultClass) Then
+        If Not CheckControlRecordFileKanriBango(controlRecord, soshinFilePath, resultClass) Then
             Return False
         End If
 
         Return True
     End Function
 
-    Private Shared Function CheckBlankControlRecode(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckBlankControlRecord(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         ' The column constants are 1-based positions, so each index is the constant minus 1.
-        Dim idx As Integer = RECODE_SHUBETSU_COLUMN_NO - 1
+        Dim idx As Integer = RECORD_SHUBETSU_COLUMN_NO - 1
 
         '○レコード種別	’で１列目の「レコード種別」が空白であること
         Dim messageId As MessageID = MessageID.S1DSM4005E
-        Dim rowNo As Integer = CONTROL_RECODE_ROW_NO
-        Dim columnNo As Integer = RECODE_SHUBETSU_COLUMN_NO
-        idx = RECODE_SHUBETSU_COLUMN_NO - 1
-        If String.IsNullOrWhiteSpace(controlRecode(idx)) Then
+        Dim rowNo As Integer = CONTROL_RECORD_ROW_NO
+        Dim columnNo As Integer = RECORD_SHUBETSU_COLUMN_NO
+        idx = RECORD_SHUBETSU_COLUMN_NO - 1
+        If String.IsNullOrWhiteSpace(controlRecord(idx)) Then
             SetResult(resultClass, messageId, soshinFilePath, Nothing, rowNo, columnNo)
             Return False
         End If
@@ -730,7 +730,7 @@ Public Class SendShomeiLogic
         ' ○データ種別	’で５列目の「データ種別」が空白であること
         columnNo = DATA_SHUBETSU_COLUMN_NO
         idx = columnNo - 1
-        If String.IsNullOrWhiteSpace(controlRecode(idx)) Then
+        If String.IsNullOrWhiteSpace(controlRecord(idx)) Then
             SetResult(resultClass, messageId, soshinFilePath, Nothing, rowNo, columnNo)
             Return False
         End If
@@ -738,7 +738,7 @@ Public Class SendShomeiLogic
         ' ○事業所番号（医療機関コード）'で８列目の「事業所番号」が空白であること
         columnNo = JIGYOSHI_BANGO_COLUMN_NO
         idx = columnNo - 1
-        If String.IsNullOrWhiteSpace(controlRecode(idx)) Then
+        If String.IsNullOrWhiteSpace(controlRecord(idx)) Then
             SetResult(resultClass, messageId, soshinFilePath, Nothing, rowNo, columnNo)
             Return False
         End If
@@ -746,7 +746,7 @@ Public Class SendShomeiLogic
         '○処理対象年月	’で１１列目の「処理対象年月」が空白であること
         columnNo = SHORI_TAISHO_NENGETSU_COLUMN_NO
         idx = columnNo - 1
-        If String.IsNullOrWhiteSpace(controlRecode(idx)) Then
+        If String.IsNullOrWhiteSpace(controlRecord(idx)) Then
             SetResult(resultClass, messageId, soshinFilePath, Nothing, rowNo, columnNo)
             Return False
         End If
@@ -755,16 +755,16 @@ Public Class SendShomeiLogic
 
     End Function
 
-    Private Shared Function CheckFormControlRecode(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckFormControlRecord(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         ' ○処理年月	’で１１列目の「処理対象年月」の形式が”YYYYMM”ではない
         Dim columnNo As Integer = SHORI_TAISHO_NENGETSU_COLUMN_NO
         Dim idx As Integer = columnNo - 1
-        Dim shoriTaishoNengetsu As String = controlRecode(idx)
+        Dim shoriTaishoNengetsu As String = controlRecord(idx)
         Dim dateAndTime As DateTime
         ' The parse uses the current culture and requires exactly six digits in the yyyyMM form.
         If Not DateTime.TryParseExact(shoriTaishoNengetsu, "yyyyMM", Nothing, DateTimeStyles.None, dateAndTime) Then
             ' ユーザーに入力された値が’YYYYMM’の形式ではない。
-            SetResult(resultClass, MessageID.S1DSM4006E, soshinFilePath, "YYYYMM", CONTROL_RECODE_ROW_NO, SHORI_TAISHO_NENGETSU_COLUMN_NO)
+            SetResult(resultClass, MessageID.S1DSM4006E, soshinFilePath, "YYYYMM", CONTROL_RECORD_ROW_NO, SHORI_TAISHO_NENGETSU_COLUMN_NO)
             Return False
         End If
 
@@ -772,17 +772,17 @@ Public Class SendShomeiLogic
     End Function
 
     '制御レコードの「データ種別」を取得
-    Private Shared Function CheckGetDataShubetsu(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
-        ' This stores the data type in shared state. CheckDataRecodeKokanJohoShikibetsuNo and
+    Private Shared Function CheckGetDataShubetsu(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+        ' This stores the data type in shared state. CheckDataRecordKokanJohoShikibetsuNo and
         ' SetDataShubetsuDictionary read it later for the same file, so this check must run before
         ' the data-record checks.
-        fieldFileDataShubetsu = controlRecode(DATA_SHUBETSU_COLUMN_NO - 1)
+        fieldFileDataShubetsu = controlRecord(DATA_SHUBETSU_COLUMN_NO - 1)
 
         ' ４．制御レコード項目の「データ種別」が請求情報定義上、交換情報識別番号に対応する通りであること
         Dim condResult = From ds In seikyuInfoDefinitionDataSet.KokanJohoShikibetsuBangoDef Where ds.DataShubetsu = fieldFileDataShubetsu Select ds.DataShubetsu
 
         If condResult.ToArray.Length = 0 Then
-            SetResult(resultClass, MessageID.S1DSM4010E, soshinFilePath, Nothing, CONTROL_RECODE_ROW_NO, DATA_SHUBETSU_COLUMN_NO)
+            SetResult(resultClass, MessageID.S1DSM4010E, soshinFilePath, Nothing, CONTROL_RECORD_ROW_NO, DATA_SHUBETSU_COLUMN_NO)
             Return False
         End If
 
@@ -791,21 +791,21 @@ Public Class SendShomeiLogic
     End Function
 
     ' ○事業所番号（医療機関コード）	<jigyoshoBango>と異なる
-    Private Shared Function CheckControlRecodeJigyoshoNo(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal jigyoshoBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckControlRecordJigyoshoNo(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal jigyoshoBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim columnNo As Integer = JIGYOSHI_BANGO_COLUMN_NO
         Dim idx As Integer = columnNo - 1
         ' This is an exact comparison with no trimming or case folding.
-        If Not String.Equals(controlRecode(idx), jigyoshoBango) Then
-            SetResult(resultClass, MessageID.S1DSM4007E, soshinFilePath, Nothing, CONTROL_RECODE_ROW_NO, JIGYOSHI_BANGO_COLUMN_NO)
+        If Not String.Equals(controlRecord(idx), jigyoshoBango) Then
+            SetResult(resultClass, MessageID.S1DSM4007E, soshinFilePath, Nothing, CONTROL_RECORD_ROW_NO, JIGYOSHI_BANGO_COLUMN_NO)
             Return False
         End If
 
         Return True
     End Function
 
-    Private Shared Function CheckControlRecodeShoriTaishoNengetsu(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckControlRecordShoriTaishoNengetsu(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim idx As Integer = SHORI_TAISHO_NENGETSU_COLUMN_NO - 1
-        Dim shoriTaishoNengetsu As String = controlRecode(idx)
+        Dim shoriTaishoNengetsu As String = controlRecord(idx)
         ' The first file sets the processing month. Every later file must carry the identical
         ' string.
         If fieldShoriTaishoNengetsu Is Nothing Then
@@ -813,7 +813,7 @@ Public Class SendShomeiLogic
         Else
             ' ○処理対象年月	全ての送信ファイルで値が同一であること
             If Not String.Equals(shoriTaishoNengetsu, fieldShoriTaishoNengetsu) Then
-                SetResult(resultClass, MessageID.S1DSM4008E, soshinFilePath, Nothing, CONTROL_RECODE_ROW_NO, SHORI_TAISHO_NENGETSU_COLUMN_NO)
+                SetResult(resultClass, MessageID.S1DSM4008E, soshinFilePath, Nothing, CONTROL_RECORD_ROW_NO, SHORI_TAISHO_NENGETSU_COLUMN_NO)
                 Return False
             End If
         End If
@@ -821,9 +821,9 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    Private Shared Function CheckControlRecodeFileKanriBango(ByVal controlRecode As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckControlRecordFileKanriBango(ByVal controlRecord As String(), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim idx As Integer = FILE_KANRI_NO_COLUMN_NO - 1
-        Dim fileKanriNo As String = controlRecode(idx)
+        Dim fileKanriNo As String = controlRecord(idx)
         ' The first file's control record decides whether the whole send is a test or a production
         ' claim. Every later file must agree, and the resulting "1" or "0" becomes the seikyuKubun
         ' that is sent.
@@ -838,12 +838,12 @@ Public Class SendShomeiLogic
             ' Test判定中は、Test一致かどうかのチェック
             If String.Equals(fileKanriNoTestFlag, SEIKYU_KUBUN_TEST) Then
                 If Not String.Equals(fileKanriNo, TEST_SEIKYU) Then
-                    SetResult(resultClass, MessageID.S1DSM4009E, soshinFilePath, Nothing, CONTROL_RECODE_ROW_NO, FILE_KANRI_NO_COLUMN_NO)
+                    SetResult(resultClass, MessageID.S1DSM4009E, soshinFilePath, Nothing, CONTROL_RECORD_ROW_NO, FILE_KANRI_NO_COLUMN_NO)
                     Return False
                 End If
             ElseIf String.Equals(fileKanriNoTestFlag, SEIKYU_KUBUN_HONBAN) Then
                 If String.Equals(fileKanriNo, TEST_SEIKYU) Then
-                    SetResult(resultClass, MessageID.S1DSM4009E, soshinFilePath, Nothing, CONTROL_RECODE_ROW_NO, FILE_KANRI_NO_COLUMN_NO)
+                    SetResult(resultClass, MessageID.S1DSM4009E, soshinFilePath, Nothing, CONTROL_RECORD_ROW_NO, FILE_KANRI_NO_COLUMN_NO)
                     Return False
                 End If
             End If
@@ -851,7 +851,7 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    Private Shared Function CheckDataRecodeForm(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckDataRecordForm(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim rowNo As Integer = 0
         Dim kokanJohoShikibetsuBango As String = Nothing
 
@@ -865,7 +865,7 @@ Public Class SendShomeiLogic
             ' よって１レコードの桁数を超えて存在する項目については、担保できない構造である。
             ' １レコードごとに桁数チェックを実施する
             'データレコードの項目数が設定された交換情報識別番号の定義の項目数と一致すること
-            If Not CheckDataRecodeKokanJohoShikibetsuNo(csvList(i), rowNo, soshinFilePath, kokanJohoShikibetsuBango, resultClass) Then
+            If Not CheckDataRecordKokanJohoShikibetsuNo(csvList(i), rowNo, soshinFilePath, kokanJohoShikibetsuBango, resultClass) Then
                 Return False
             End If
 
@@ -876,7 +876,7 @@ Public Class SendShomeiLogic
             ' 請求情報定義上の「レコード種別コード」＝”0”とは、項目数の定義がないことを意味する
             ' この場合、定義もないため項目数のチェックは行われない。
             ' また、データレコードのレコード種別は”"とする。
-            If Not checkDataRecodeKomokusu(csvList(i), rowNo, soshinFilePath, kokanJohoShikibetsuBango, resultClass) Then
+            If Not checkDataRecordKomokusu(csvList(i), rowNo, soshinFilePath, kokanJohoShikibetsuBango, resultClass) Then
                 Return False
             End If
         Next
@@ -885,19 +885,19 @@ Public Class SendShomeiLogic
     End Function
 
     'A-7-4-4(3)
-    Private Shared Function CheckDataRecodeKokanJohoShikibetsuNo(ByVal dataRecodeRow As String(), ByVal rowNo As Integer, ByVal soshinFilePath As String, ByRef kokanJohoShikibetsuBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckDataRecordKokanJohoShikibetsuNo(ByVal dataRecordRow As String(), ByVal rowNo As Integer, ByVal soshinFilePath As String, ByRef kokanJohoShikibetsuBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim kokanJohoShikibetsuBangoTemp As String = Nothing
 
         ' 交換情報識別番号を３列目から取得する。
         ' データレコードの項目数は交換情報識別番号の定義項目数を満たす必要がある。
         ' 請求情報定義上の「交換情報識別番号」に定義された項目数と同じ列数が存在するかチェック
-        If dataRecodeRow.Count < KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO Then
+        If dataRecordRow.Count < KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO Then
             SetResult(resultClass, MessageID.S1DSM4003E, soshinFilePath, KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO.ToString(), rowNo, KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO)
             Return False
         End If
 
         'データレコードの3列目=交換情報識別番号が存在するかチェック
-        kokanJohoShikibetsuBangoTemp = dataRecodeRow(KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO - 1)
+        kokanJohoShikibetsuBangoTemp = dataRecordRow(KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO - 1)
         If String.IsNullOrWhiteSpace(kokanJohoShikibetsuBangoTemp) Then
             SetResult(resultClass, MessageID.S1DSM4005E, soshinFilePath, Nothing, rowNo, KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO)
             Return False
@@ -921,47 +921,47 @@ Public Class SendShomeiLogic
     End Function
 
     'データレコードのレコード種別が請求情報定義上、記録種別コードに対応する通りであることのチェック
-    Private Shared Function checkDataRecodeKomokusu(ByVal dataRecodeRow As String(), ByVal rowNo As Integer, ByVal soshinFilePath As String, ByVal kokanJohoShikibetsuBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function checkDataRecordKomokusu(ByVal dataRecordRow As String(), ByVal rowNo As Integer, ByVal soshinFilePath As String, ByVal kokanJohoShikibetsuBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         ' データレコードのレコード種別が請求情報定義上、記録種別コードに対応する通りであることを確認
         ' ４．データレコードのレコード種別が請求情報定義上、記録種別コードに対応する通りであること
 
         ' 請求情報定義上の「レコード種別コード」”0”の場合、レコード種別には”"が入ることを前提とする
         ' -->”0”レコード種別は固有の交換情報識別番号を持つことで対応
-        Dim recodeShubetsuCode As String = Nothing
+        Dim dataRecordShubetsuCode As String = Nothing
 
-        Dim recodeShubetsuResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango Select ds.RecordShubetsuCode
+        Dim recordShubetsuResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango Select ds.RecordShubetsuCode
 
         ' 請求情報定義上の「レコード種別コード」＝”0”とは、項目数の定義がないことを意味する
         ' この場合、データレコードのレコード種別のチェックは行われない。
-        If Not recodeShubetsuResult.ElementAtOrDefault(0) = RECODE_SHUBETSU_ZERO Then
-            If dataRecodeRow.Count < RECODE_SHUBETSU_CODE_COLUMN_NO Then
-                SetResult(resultClass, MessageID.S1DSM4003E, soshinFilePath, RECODE_SHUBETSU_CODE_COLUMN_NO.ToString, rowNo, RECODE_SHUBETSU_CODE_COLUMN_NO)
+        If Not recordShubetsuResult.ElementAtOrDefault(0) = RECORD_SHUBETSU_ZERO Then
+            If dataRecordRow.Count < RECORD_SHUBETSU_CODE_COLUMN_NO Then
+                SetResult(resultClass, MessageID.S1DSM4003E, soshinFilePath, RECORD_SHUBETSU_CODE_COLUMN_NO.ToString, rowNo, RECORD_SHUBETSU_CODE_COLUMN_NO)
                 Return False
             End If
 
             'データレコードの4列目=レコード種別が存在するかチェック
-            recodeShubetsuCode = dataRecodeRow(RECODE_SHUBETSU_CODE_COLUMN_NO - 1)
-            If String.IsNullOrWhiteSpace(recodeShubetsuCode) Then
-                SetResult(resultClass, MessageID.S1DSM4005E, soshinFilePath, Nothing, rowNo, RECODE_SHUBETSU_CODE_COLUMN_NO)
+            dataRecordShubetsuCode = dataRecordRow(RECORD_SHUBETSU_CODE_COLUMN_NO - 1)
+            If String.IsNullOrWhiteSpace(dataRecordShubetsuCode) Then
+                SetResult(resultClass, MessageID.S1DSM4005E, soshinFilePath, Nothing, rowNo, RECORD_SHUBETSU_CODE_COLUMN_NO)
                 Return False
             End If
 
             'データレコードの4列目=レコード種別が請求情報定義上存在することのチェック
-            Dim condResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango And ds.RecordShubetsuCode = recodeShubetsuCode
+            Dim condResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango And ds.RecordShubetsuCode = dataRecordShubetsuCode
             If condResult.Count = 0 Then
-                SetResult(resultClass, MessageID.S1DSM4012E, soshinFilePath, Nothing, rowNo, RECODE_SHUBETSU_CODE_COLUMN_NO)
+                SetResult(resultClass, MessageID.S1DSM4012E, soshinFilePath, Nothing, rowNo, RECORD_SHUBETSU_CODE_COLUMN_NO)
                 Return False
             End If
         Else
-            recodeShubetsuCode = RECODE_SHUBETSU_ZERO
+            dataRecordShubetsuCode = RECORD_SHUBETSU_ZERO
         End If
 
         '  ・データレコードの項目数が設定されたレコード種別コードの定義の項目数と一致すること
-        Dim komokusuResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango And ds.RecordShubetsuCode = recodeShubetsuCode Select komokusuValue = ds.Komokusu
+        Dim komokusuResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango And ds.RecordShubetsuCode = dataRecordShubetsuCode Select komokusuValue = ds.Komokusu
         ' Komokusu counts only the defined items, so the row must have two more columns than that.
         ' For example, a Komokusu of 10 means exactly 12 columns.
         Dim komokusu As Integer = CInt(komokusuResult.ElementAtOrDefault(0)) + 2
-        If Not dataRecodeRow.Count.ToString = komokusu.ToString Then
+        If Not dataRecordRow.Count.ToString = komokusu.ToString Then
             SetResult(resultClass, MessageID.S1DSM4004E, soshinFilePath, komokusu.ToString, rowNo)
             Return False
         End If
@@ -969,31 +969,31 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    Private Shared Function CheckDataRecodeKomoku(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal serviceTeikyoNengetsuList As List(Of String), ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
+    Private Shared Function CheckDataRecordKomoku(ByVal csvList As List(Of String()), ByVal soshinFilePath As String, ByVal serviceTeikyoNengetsuList As List(Of String), ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim rowNo As Integer = 0
         For i As Integer = 1 To csvList.Count - 2
             rowNo = i + 1
 
-            ' Index 2 is the third column and index 3 the fourth. CheckDataRecodeForm has already
+            ' Index 2 is the third column and index 3 the fourth. CheckDataRecordForm has already
             ' required them, and a column count matching the definition, for every data row.
             Dim kokanJohoShikibetsuBango As String = csvList(i)(2)
-            Dim recodeShubetsuCode As String = Nothing
+            Dim dataRecordShubetsuCode As String = Nothing
 
             ' 請求情報定義上の「レコード種別コード」”0”の場合、レコード種別には”0"を用いる
             ' -->”0”レコード種別は固有の交換情報識別番号を持つことで対応
             Dim condResult = From ds In seikyuInfoDefinitionDataSet.DataRecordDef Where ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango Select ds.RecordShubetsuCode
-            ' This follows the same rule as checkDataRecodeKomokusu, so both checks look up the
+            ' This follows the same rule as checkDataRecordKomokusu, so both checks look up the
             ' same definition rows.
-            If condResult.ElementAtOrDefault(0) = RECODE_SHUBETSU_ZERO Then
-                recodeShubetsuCode = RECODE_SHUBETSU_ZERO
+            If condResult.ElementAtOrDefault(0) = RECORD_SHUBETSU_ZERO Then
+                dataRecordShubetsuCode = RECORD_SHUBETSU_ZERO
             Else
-                recodeShubetsuCode = csvList(i)(3)
+                dataRecordShubetsuCode = csvList(i)(3)
             End If
 
             'A-7-4-5
             '請求情報定義ファイル情報にて、必須性、桁数チェックを行う
             Dim row = From ds In seikyuInfoDefinitionDataSet.KomokuDef _
-                            Where ds.RecordShubetsuCode = recodeShubetsuCode And ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango
+                            Where ds.RecordShubetsuCode = dataRecordShubetsuCode And ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango
 
             ' A non-zero count is True, so rows with no item definitions are skipped without
             ' error.
