@@ -207,7 +207,6 @@ Friend Class ErrorUtil
     ''' </summary>
     ''' <returns>書き込む内容</returns>
     Private Shared Function GetSystemInfo() As String
-        Dim strSystemInfo As String = String.Empty
         Dim strOSVersion As String = String.Empty
         Dim strFrameWorkVersion As String = String.Empty
 
@@ -235,13 +234,11 @@ Friend Class ErrorUtil
     ''' </summary>
     ''' <returns>書き込む内容</returns>
     Private Shared Function GetAppInfo(ByVal astrApiVersion As String) As String
-        Dim strApplicationInfo As String = String.Empty
         Dim strAppVersion As String = String.Empty
         Dim strAppPath As String = String.Empty
 
         'アプリケーションバージョン
         Try
-            Dim assemblyVersion As Version = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
             strAppVersion = String.Format(GCstrErrorLogFormat, "APIバージョン", astrApiVersion)
 
         Catch ex As Exception

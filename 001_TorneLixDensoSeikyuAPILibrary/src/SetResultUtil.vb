@@ -70,12 +70,11 @@ Friend Class SetResultUtil
             ' result set from its result code. Message ID and message are copied only when a
             ' DataSet came back.
             If response.CancelFlag = True Then
-                Dim commonResult As ResultClass.CommonResult = baseResultClass
                 '処理結果クラスに値をセット
                 If Not IsNothing(response.DataSet) Then
                     ' This needs a ShoriKekkaJouhou table with at least one row;
                     ' ElementAtOrDefault returns Nothing for an empty table.
-                    SetCommonResultInfo(response.DataSet.Tables("ShoriKekkaJouhou").AsEnumerable.ElementAtOrDefault(0), commonResult)
+                    SetCommonResultInfo(response.DataSet.Tables("ShoriKekkaJouhou").AsEnumerable.ElementAtOrDefault(0), baseResultClass)
                 End If
                 'キャンセルの場合は、ここで処理を終了する
                 baseResultClass.result = [Enum].Result.Cancel
@@ -275,9 +274,7 @@ Friend Class SetResultUtil
 
         ' Invalid Base64 throws FormatException, and Nothing throws ArgumentNullException. The
         ' stream wraps the decoded array and starts at position 0.
-        Dim bytes As Byte() = Convert.FromBase64String(strBase64)
-        Dim stream As IO.MemoryStream = New IO.MemoryStream(bytes)
-        Return stream
+        Return New IO.MemoryStream(Convert.FromBase64String(strBase64))
 
     End Function
 
@@ -355,9 +352,7 @@ Friend Class SetResultUtil
             ' Only the first inspection row is used. With no row, the stream and file name
             ' stay unset.
             If shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou.Rows.Count <> 0 Then
-                Dim base64String As String = shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou(0).ShomeiTenkenKekkaFile
-                Dim stream As IO.MemoryStream = ConvertStreamFromBase64(base64String)
-                resultClass.tenkenKekka = stream
+                resultClass.tenkenKekka = ConvertStreamFromBase64(shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou(0).ShomeiTenkenKekkaFile)
                 resultClass.tenkenKekkaFileName = shomeiSoshinTenkenKekkaShutokuDataSet.ShomeiTenkenKekkaJouhou(0).ShomeiTenkenKekkaFileName
             End If
         End If
@@ -397,9 +392,7 @@ Friend Class SetResultUtil
                     End If
 
                     If String.IsNullOrEmpty(torikeshiKekkaInfo.ShomeiTorikeshiKekkaFile) = False Then
-                        Dim base64String As String = torikeshiKekkaInfo.ShomeiTorikeshiKekkaFile
-                        Dim stream As IO.MemoryStream = ConvertStreamFromBase64(base64String)
-                        torikeshiKekkaInfoDataClass.torikeshiKekka = stream
+                        torikeshiKekkaInfoDataClass.torikeshiKekka = ConvertStreamFromBase64(torikeshiKekkaInfo.ShomeiTorikeshiKekkaFile)
                     End If
 
                     '登録解除結果情報一覧作成

@@ -492,8 +492,7 @@ Friend Class XmlUtil
                             lstrKey = lxmlReader.LocalName     'ElementName
                             Continue While
                         Case XmlNodeType.Text
-                            Dim lstrValue As String = lxmlReader.Value 'InnnerText
-                            ldctConfigData.Add(lstrKey, lstrValue)
+                            ldctConfigData.Add(lstrKey, lxmlReader.Value)
                             Continue While
                     End Select
                 End While

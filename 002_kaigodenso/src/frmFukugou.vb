@@ -20,7 +20,6 @@ Public Class frmFukugou
         MyLogger.Info("[btnSelectFile_Click] START")
         ' OpenFileDialogクラスのインスタンスを作成
         Try
-            Dim titleSuccessCount As Integer = 0
             Dim dialog As New OpenFileDialog()
             dialog.FileName = ""
             ' RestoreDirectory puts the current directory back after the dialog, so relative paths
@@ -205,7 +204,7 @@ Public Class frmFukugou
                         '-----------------------------------
                         ' 解凍完了メッセージ
                         '-----------------------------------
-                        Dim successZipComp = MessageBox.Show("解凍が終了しました。",
+                        MessageBox.Show("解凍が終了しました。",
                                                              "確認",
                                                              MessageBoxButtons.OK,
                                                              MessageBoxIcon.Information,
@@ -234,12 +233,11 @@ Public Class frmFukugou
 
         'case2
         Dim encryptedFileStream As System.IO.Stream = New System.IO.MemoryStream(filebt)
-        Dim str_cryptedFilesDestDir As String = fukugosakiDir
 
         'APIファイル名＋/を結合して、API_Decodeを実行する。
         Dim result As New DensoSeikyuAPILibrary.ResultClass.FukugoResult()
         ' The destination folder is passed with a trailing backslash added.
-        result = DensoSeikyuAPILibrary.LogicClass.DecodeLogic.CallDecodeTool(encryptedFileStream, str_cryptedFilesDestDir & "\")
+        result = DensoSeikyuAPILibrary.LogicClass.DecodeLogic.CallDecodeTool(encryptedFileStream, fukugosakiDir & "\")
 
         '解凍に失敗 成功以外の場合は、処理を終了
         If result.result <> DensoSeikyuAPILibrary.Enum.Result.Success Then

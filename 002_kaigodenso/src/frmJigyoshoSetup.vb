@@ -550,9 +550,8 @@ Partial Public Class frmJigyoshoSetup
 
             'sort順に並べ替えたDataRow配列
             Dim sortedRows As DataRow() = dgv.DataSource.Select(Nothing, "sort ASC").Clone
-            Dim sortedTable As New DataTable
             ' Clone copies only the schema, and the rows are then imported in sorted order.
-            sortedTable = dgv.DataSource.Clone
+            Dim sortedTable As DataTable = dgv.DataSource.Clone
             For Each row As DataRow In sortedRows
                 sortedTable.ImportRow(row)
             Next
@@ -881,7 +880,7 @@ Partial Public Class frmJigyoshoSetup
                         If strJigyoCode.Trim.Length > 0 Then
                             objMJigyoshos.UserId = objMUsers.UserId
                             objMJigyoshos.Code = strJigyoCode.Trim
-                            objMJigyoshos.Sort = Convert.ToString(intCnt)
+                            objMJigyoshos.Sort = intCnt
                             MyLogger.Info("[objMJigyoshos.UserId] " & objMJigyoshos.UserId)
                             MyLogger.Info("[objMJigyoshos.Code] " & objMJigyoshos.Code)
                             MyLogger.Info("[objMJigyoshos.Sort] " & objMJigyoshos.Sort)

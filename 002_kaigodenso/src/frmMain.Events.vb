@@ -368,8 +368,6 @@ Partial Public Class frmMain
         MyLogger.Info("[btnNewSendWait_Click] START")
         Try
 
-            Dim pageIndex As Integer = 0
-
             Dim OFD As New OpenFileDialog
             ' Only the log message differs; InitialDirectory is set to the path either way.
             If System.IO.Directory.Exists(frmMain.DIRECTORY_PATH) = False Then
@@ -415,7 +413,6 @@ Partial Public Class frmMain
             End If
 
             Cursor.Current = Cursors.WaitCursor
-            Dim resurt As Boolean = True
 
             ' 印影郵送依頼分の送信
             If Me.API_SendShomeiJoho() Then

@@ -61,7 +61,7 @@ Public Class frmNWSetting
                             MessageBoxButtons.OK,
                             MessageBoxIcon.Information,
                             MessageBoxDefaultButton.Button2)
-            MyLogger.Info("[ネットワーク設定画面] Proxy設定:" & retProxyTxt.ToString & "]")
+            MyLogger.Info("[ネットワーク設定画面] Proxy設定:" & retProxyTxt & "]")
         Catch ex As Exception
             ErrDialog.ErrorDialogOpen(ex, "")
         End Try

@@ -65,7 +65,7 @@ Namespace LogicClass
                 Using streamReader As New StreamReader(shiteiFileDownloadResult.file, System.Text.Encoding.GetEncoding("shift_jis"))
                     ' 請求サービスから送られてきたファイル内容の各行を区切り文字でsplitして
                     ' マニュアル一覧項目の配列を生成→ManualInfo クラスにつめる
-                    Dim lineStrings() As String = Split(streamReader.ReadToEnd().ToString(), vbCrLf)
+                    Dim lineStrings() As String = Split(streamReader.ReadToEnd(), vbCrLf)
                     For Each lineString As String In lineStrings
                         Dim splitList() As String = Split(lineString, ",")
 

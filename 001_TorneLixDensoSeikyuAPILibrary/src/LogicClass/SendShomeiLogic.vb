@@ -360,9 +360,7 @@ Public Class SendShomeiLogic
 
         'A-7-3,4
         '送信ファイルのチェックを行う
-        result = CheckSeikyuFile(jigyoshoNo, soshinFilePathList)
-
-        Return result
+        Return CheckSeikyuFile(jigyoshoNo, soshinFilePathList)
 
     End Function
 
