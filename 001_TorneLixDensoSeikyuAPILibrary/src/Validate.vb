@@ -367,11 +367,10 @@ Friend Class Validate
     ''' <returns>妥当性 True = OK、False = NG</returns>
     Friend Shared Function ValidateVersionBango(ByVal checkStr As String, comResult As CommonResult) As Boolean
         Const itemNm As String = "バージョン番号"
-        ' The literal 10 equals VERSION_BANGO_LENGTH. The pattern allows at most 10 characters, as
-        ' in "12.34.56-7". "1.2.3-4" also matches, while "1.2.3" fails for lack of the one-digit
-        ' suffix.
+        ' The pattern allows at most VERSION_BANGO_LENGTH (10) characters, as in "12.34.56-7".
+        ' "1.2.3-4" also matches, while "1.2.3" fails for lack of the one-digit suffix.
         If (IsBlank(checkStr, comResult, itemNm)) OrElse
-           (IsOverMaxLength(checkStr, 10, comResult, itemNm)) OrElse
+           (IsOverMaxLength(checkStr, VERSION_BANGO_LENGTH, comResult, itemNm)) OrElse
            (Not IsRegex(checkStr, comResult, itemNm, VERSION_BANGO_REGEX, VERSION_BANGO_REGEX_DISPLAY)) Then
             Return False
         Else

@@ -283,16 +283,14 @@ Partial Public Class frmMain
                                 "確認", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             Else
                 Dim printForm As New FrmPrint
-                ' ShowDialog returns a DialogResult, so these numbers are its values: 6 is Yes, 4
-                ' is Retry and 1 is OK. FrmPrint must close with Yes for preview, Retry for the
-                ' print dialog and OK for printing at once. Any other result, such as Cancel, does
-                ' nothing.
-                Dim prev As String = printForm.ShowDialog()
-                If prev = 6 Then 'プレビュー
+                ' FrmPrint must close with Yes for preview, Retry for the print dialog and OK for
+                ' printing at once. Any other result, such as Cancel, does nothing.
+                Dim prev As DialogResult = printForm.ShowDialog()
+                If prev = DialogResult.Yes Then 'プレビュー
                     WebBrowser1.ShowPrintPreviewDialog()
-                ElseIf prev = 4 Then 'プリント
+                ElseIf prev = DialogResult.Retry Then 'プリント
                     WebBrowser1.ShowPrintDialog()
-                ElseIf prev = 1 Then '即時印刷
+                ElseIf prev = DialogResult.OK Then '即時印刷
                     WebBrowser1.Print()
                     MessageBox.Show("印刷しました",
                                     "確認", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)

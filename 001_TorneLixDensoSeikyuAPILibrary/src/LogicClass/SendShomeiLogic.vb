@@ -528,13 +528,13 @@ Public Class SendShomeiLogic
 
             '制御レコードのチェックを行う
             'A-7-4-2
-            If Not CheckControlRecordCount(csvList(0), soshinFilePath, resultClass) Then
+            If Not CheckControlRecordCount(csvList(CONTROL_RECORD_ROW_NO - 1), soshinFilePath, resultClass) Then
                 Return resultClass
             End If
 
             '制御レコード項目のチェックを行う
             'A-7-4-3
-            If Not CheckControlRecordKomoku(csvList(0), soshinFilePath, jigyoshoBango, resultClass) Then
+            If Not CheckControlRecordKomoku(csvList(CONTROL_RECORD_ROW_NO - 1), soshinFilePath, jigyoshoBango, resultClass) Then
                 Return resultClass
             End If
 
@@ -636,7 +636,7 @@ Public Class SendShomeiLogic
         '２行目～最終行ひとつ前までがデータレコードであることのチェック（レコード種別が'2'であること）
         '最終行のレコード種別が'3'であることのチェック
         Dim rowNo As Integer = 0
-        Dim columnNo As Integer = 0
+        Dim columnNo As Integer = RECORD_SHUBETSU_COLUMN_NO - 1
         ' The first row must be "1", the last row "3" and every row in between "2". With at least
         ' 3 rows, at least one data record exists.
         For i As Integer = 0 To csvList.Count - 1
@@ -972,9 +972,9 @@ Public Class SendShomeiLogic
         For i As Integer = 1 To csvList.Count - 2
             rowNo = i + 1
 
-            ' Index 2 is the third column and index 3 the fourth. CheckDataRecordForm has already
-            ' required them, and a column count matching the definition, for every data row.
-            Dim kokanJohoShikibetsuBango As String = csvList(i)(2)
+            ' CheckDataRecordForm has already required these two columns, and a column count
+            ' matching the definition, for every data row.
+            Dim kokanJohoShikibetsuBango As String = csvList(i)(KOKAN_JOHO_SHIKIBETSU_NO_COLUMN_NO - 1)
             Dim dataRecordShubetsuCode As String = Nothing
 
             ' 請求情報定義上の「レコード種別コード」”0”の場合、レコード種別には”0"を用いる
@@ -985,7 +985,7 @@ Public Class SendShomeiLogic
             If condResult.ElementAtOrDefault(0) = RECORD_SHUBETSU_ZERO Then
                 dataRecordShubetsuCode = RECORD_SHUBETSU_ZERO
             Else
-                dataRecordShubetsuCode = csvList(i)(3)
+                dataRecordShubetsuCode = csvList(i)(RECORD_SHUBETSU_CODE_COLUMN_NO - 1)
             End If
 
             'A-7-4-5
