@@ -711,7 +711,6 @@ Friend Class Validate
     ''' <param name="s">判定対象の文字列</param>
     ''' <param name="index">判定対象のインデックス</param>
     ''' <returns>異体字セレクタ=True / 上記以外=False</returns>
-    ''' <remarks>2016/11/08⑭特定不可文字No20161117_04対応</remarks>
     Public Shared Function gfnIsVariationSelector(ByVal s As String, ByVal index As Integer) As Boolean
         ' ConvertToUtf32 throws on an unpaired surrogate, so a lone high or low surrogate returns
         ' False before the conversion.

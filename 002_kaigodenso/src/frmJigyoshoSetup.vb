@@ -12,7 +12,7 @@ Partial Public Class frmJigyoshoSetup
     ''' </summary>
     Property ValueMUsersDataSource As DataTable
 
-#Region "0.1.2 Frame load"
+#Region "Frame load"
     '=============================================================================
     ' 機能      :フレーム load
     '
@@ -41,7 +41,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "0.1.3 Form Shown"
+#Region "Form Shown"
     '=============================================================================
     ' 機能      :フレーム Shown
     '
@@ -64,7 +64,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "4.1.1 btnNew.Click"
+#Region "btnNew.Click"
     '=============================================================================
     ' 機能      :btnNew.Click
     ' 
@@ -92,7 +92,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.2 txtUserID.TextChanged"
+#Region "txtUserID.TextChanged"
     '=============================================================================
     ' 機能      :textUserID.TextChanged
     '
@@ -126,7 +126,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.3 btnRightJigyosho_Click"
+#Region "btnRightJigyosho_Click"
     '=============================================================================
     ' 機能      :btnRightJigyosho_Click
     ' 
@@ -156,7 +156,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "4.1.4 btnLeftJigyosho_Click"
+#Region "btnLeftJigyosho_Click"
     '=============================================================================
     ' 機能      :btnLeftJigyosho_Click
     ' 
@@ -197,7 +197,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.5 btnRegist_Click"
+#Region "btnRegist_Click"
     '=============================================================================
     ' 機能      : btnRegist_Click
     ' 
@@ -277,7 +277,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "4.1.6 dgvUser_SelectionChanged"
+#Region "dgvUser_SelectionChanged"
     '=============================================================================
     ' 機能      :dgvUser_SelectionChanged
     ' 
@@ -297,7 +297,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.7 dgvUser_Click"
+#Region "dgvUser_Click"
     '=============================================================================
     ' 機能      :dgvUser_Click
     ' 
@@ -319,7 +319,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.7.1 dgvUser_callData"
+#Region "dgvUser_callData"
     '---------------------------------------------
     ' dgvUser_callData
     ' 
@@ -370,7 +370,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.8 btnUserUp_Click"
+#Region "btnUserUp_Click"
     '=============================================================================
     ' 機能      :btnUserUp_Click
     ' 
@@ -395,7 +395,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "4.1.9 btnUserDown_Click"
+#Region "btnUserDown_Click"
     '=============================================================================
     ' 機能      :btnUserDown_Click
     ' 
@@ -418,7 +418,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "4.1.10 btnJigyoshoUp_Click"
+#Region "btnJigyoshoUp_Click"
     '=============================================================================
     ' 機能      :btnJigyoshoUp_Click
     ' 
@@ -454,7 +454,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.11 btnJigyoshoDown_Click"
+#Region "btnJigyoshoDown_Click"
     '=============================================================================
     ' 機能      :btnJigyoshoDown_Click
     ' 
@@ -488,7 +488,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.11.1 movedgvRecord"
+#Region "movedgvRecord"
     '---------------------------------------------
     ' movedgvRecord
     ' 
@@ -579,7 +579,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.12　btnDel_Click"
+#Region "btnDel_Click"
     '=============================================================================
     ' 機能      :btnDel_Click
     ' 
@@ -610,7 +610,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "1.14 btnUserRegist_Click"
+#Region "btnUserRegist_Click"
     '=====================================================================
     ' 機能   btnUserRegist_Click
     ' 
@@ -676,7 +676,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.16 txtJigyoshoNum_Enter"
+#Region "txtJigyoshoNum_Enter"
     '=============================================================================
     ' 機能      :txtJigyoshoNum_Enter
     ' 
@@ -693,7 +693,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.1.17 chckNonMsg_CheckedChanged"
+#Region "chckNonMsg_CheckedChanged"
     '-----------------------------------------------------------------------
     'chckNonMsg_CheckedChanged
     '機能   : パスワード保存チェック切替
@@ -716,9 +716,9 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "5.17 btnClose_Click"
+#Region "btnClose_Click"
     '_____________________________________________________________________________________________________________
-    '5.12btnClose_Click
+    'btnClose_Click
     '機能   : BTN SUB
     '
     '返り値 :Nothing
@@ -794,7 +794,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "4.2.2 setRemoveHandler"
+#Region "setRemoveHandler"
     '=============================================================================
     ' 機能      :setRemoveHandler
     '
@@ -811,7 +811,7 @@ Partial Public Class frmJigyoshoSetup
     End Sub
 #End Region
 
-#Region "4.1.14 setAddHandler"
+#Region "setAddHandler"
     '=============================================================================
     ' 機能      :setAddHandler
     '
@@ -928,7 +928,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "5.1.10 jigyosho_delete"
+#Region "jigyosho_delete"
     '=============================================================================
     ' 機能      :jigyosho_delete 事業所削除処理
     '
@@ -985,7 +985,7 @@ Partial Public Class frmJigyoshoSetup
     End Function
 #End Region
 
-#Region "4.1.21 setJigyoshoInfo"
+#Region "setJigyoshoInfo"
     '---------------------------------------------
     ' setJigyoshoInfo
     ' 
@@ -1014,7 +1014,7 @@ Partial Public Class frmJigyoshoSetup
 
 #End Region
 
-#Region "1.2 dataRefresh"
+#Region "dataRefresh"
     '-----------------------------------------------
     '   dataRefresh()
     '

@@ -4,22 +4,22 @@ Imports System.IO
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>D-SEY-0201:SQLite</summary>
+    ''' <summary>SQLite</summary>
     Public Property clsSQLite() As SQLiteManager.SQLite
 
-    ''' <summary>D-SEY-0201:ログインIDユーザーマスターの取得完了フラグ</summary>
+    ''' <summary>ログインIDユーザーマスターの取得完了フラグ</summary>
     Private Property FindLoginIdFlg As Boolean
 
-    ''' <summary>D-SEY-0201:事業所番号ユーザー取得完了フラグ</summary>
+    ''' <summary>事業所番号ユーザー取得完了フラグ</summary>
     Private Property FindJigyoshoBangoFlg As Boolean
 
-    ''' <summary>D-SEY-0201:ユーザーマスタ（ログインID）</summary>
+    ''' <summary>ユーザーマスタ（ログインID）</summary>
     Private Property DT_MUSERS As DataTable
 
-    ''' <summary>D-SEY-0201:クラスのカプセル化</summary>
+    ''' <summary>クラスのカプセル化</summary>
     Private Property ClsPropetySetting As PropetySetting
 
-    ''' <summary>D-SEY-0201:作業する通知HTMLファイルのパス</summary>
+    ''' <summary>作業する通知HTMLファイルのパス</summary>
     Public Property WORK_TUUCHI_HTML_PATH As String
 
 

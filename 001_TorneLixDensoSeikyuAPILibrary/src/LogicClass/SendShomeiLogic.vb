@@ -55,15 +55,8 @@ Public Class SendShomeiLogic
     Private Shared fieldFileDataShubetsu As String = Nothing
 
     ''' <summary>
-    ''' A-3-1
     ''' 請求情報照合チェックを行い、照合チェック及び電子証明書情報送信処理を行う。
     ''' </summary>
-    ''' <param name="jigyoshoNo">A-3-1-1</param>
-    ''' <param name="todofukenNo">A-3-1-2</param>
-    ''' <param name="soshinFilePath">A-3-1-3</param>
-    ''' <param name="userId">A-3-1-4</param>
-    ''' <param name="userIdDisableFlag">A-3-1-5</param>
-    ''' <returns>A-3-1-6</returns>
     ''' <remarks></remarks>
     Public Shared Function SendShomeiJoho(ByVal jigyoshoNo As String, ByVal todofukenNo As String, ByVal soshinFilePath As String, Optional ByVal userId As String = Nothing, Optional ByVal userIdDisableFlag As Boolean = False) As ShomeiSoshinResult
 
@@ -127,7 +120,6 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    'A-3-3
     ''' <summary>
     ''' 照合チェック・電子証明書送信処理を行う
     ''' </summary>
@@ -144,7 +136,6 @@ Public Class SendShomeiLogic
         Dim resultClass As New ShomeiSoshinResult
 
         Try
-            'A-3-3-1
             '送信ファイルパス
             '0～複数
             Dim soshinFilePathList As New List(Of String)
@@ -152,7 +143,6 @@ Public Class SendShomeiLogic
             ' files.
             soshinFilePathList.Add(soshinFilePath)
 
-            'A-3-3-2
             If Not ValidateSendShomeiJoho(jigyoshoNo, todofukenNo, soshinFilePathList, version, userId, versionCheckFlag, resultClass) Then
                 Return resultClass
             End If
@@ -194,19 +184,16 @@ Public Class SendShomeiLogic
             Return False
         End If
 
-        'A-3-3-3
         '事業所番号のチェック
         If Not Validate.ValidateJigyoshoBango(jigyoshoNo, result, True, Nothing, False) Then
             Return False
         End If
 
-        'A-3-3-4
         '請求先都道府県番号のチェック
         If Not Validate.ValidateSeikyusakiTodohukenBango(todofukenNo, result, True, Nothing, False) Then
             Return False
         End If
 
-        'A-3-3-5
         '送信ファイルパスのチェック
         '1件以上の存在チェックを実施する
         If Not Validate.ValidateSoshinFilePathList(soshinFilePathList, result) Then
@@ -222,14 +209,12 @@ Public Class SendShomeiLogic
 
         ' The version is checked only when the caller asks for it.
         If versionCheckFlag Then
-            'A-3-3-6
             'バージョン番号のチェック
             If Not Validate.ValidateVersionBango(version, result) Then
                 Return False
             End If
         End If
 
-        'A-3-3-7
         'ユーザーID(任意)のチェック
         If Not Validate.ValidateUserID(userId, result) Then
             Return False
@@ -252,7 +237,6 @@ Public Class SendShomeiLogic
     Private Shared Function SendShomeiJohoCommon(ByVal jigyoshoNo As String, ByVal todofukenNo As String, ByVal soshinFilePathList As List(Of String), Optional ByVal userId As String = Nothing, Optional ByVal userIdDisableFlag As Boolean = False, Optional ByVal version As String = Nothing) As ShomeiSoshinResult
         Dim result As New ShomeiSoshinResult
 
-        'A-3-3-8
         '請求情報照合チェック
         Dim checkSeikyuJohoResult As SeikyuuJouhouCheckResult = CheckSeikyuJoho(jigyoshoNo, soshinFilePathList)
         ' A failed check returns without sending. Its error details, including the file, row and
@@ -268,7 +252,6 @@ Public Class SendShomeiLogic
         Dim shoruiMeiCountDic As Dictionary(Of String, Integer) = checkSeikyuJohoResult.shoruiMeiCountDic
         Dim dataShubetsuHaveDic As Dictionary(Of String, List(Of String)) = checkSeikyuJohoResult.dataShubetsuHaveDic
 
-        'A-5
         '電子証明書の送信を行う
         Dim sendSeikyuJohoResult As SendResultData = NetworkLogic.SendSeikyuJoho(jigyoshoNo, todofukenNo, soshinFilePathList, shoriTaishoNengetsu, seikyuKubun, serviceTeikyoNengetsuList, shoruiMeiCountDic, dataShubetsuHaveDic, userId, userIdDisableFlag, version)
 
@@ -317,7 +300,6 @@ Public Class SendShomeiLogic
     End Sub
 
     ''' <summary>
-    ''' A-7
     ''' 請求情報照合チェックを行う
     ''' </summary>
     ''' <param name="jigyoshoNo"></param>
@@ -334,7 +316,6 @@ Public Class SendShomeiLogic
         fileKanriNoTestFlag = SEIKYU_KUBUN_SHOKI
         fieldFileDataShubetsu = Nothing
 
-        'A-7-1
         '送信ファイルパスのチェック
         If Not ValidateSendShomeiJoho(soshinFilePathList, result) Then
             Return result
@@ -358,7 +339,6 @@ Public Class SendShomeiLogic
         SaveSeikyuInfoFile(shiteiFileDownloadResult, seikyuInfoFileList)
         ReadSeikyuInfoFile()
 
-        'A-7-3,4
         '送信ファイルのチェックを行う
         Return CheckSeikyuFile(jigyoshoNo, soshinFilePathList)
 
@@ -506,14 +486,12 @@ Public Class SendShomeiLogic
     Private Shared Function CheckSeikyuFile(ByVal jigyoshoBango As String, ByVal soshinFilePathList As List(Of String)) As SeikyuuJouhouCheckResult
         Dim resultClass As New SeikyuuJouhouCheckResult
 
-        'A-7-3
         Dim serviceTeikyoNengetsuList As List(Of String) = New List(Of String)
         Dim shoruiMeiCountDic As New Dictionary(Of String, Integer)
         Dim dataShubetsuHaveDic As New Dictionary(Of String, List(Of String))
 
         For Each soshinFilePath In soshinFilePathList
 
-            'A-7-4-1
             If Not CheckIsShiftJIS(soshinFilePath, resultClass) Then
                 Return resultClass
             End If
@@ -521,31 +499,26 @@ Public Class SendShomeiLogic
             '送信ファイルのCSVデータ化
             Dim csvList As List(Of String()) = CsvUtil.GetCSVFileData(soshinFilePath)
 
-            'A-7-4-1
             If Not CheckFileForm(csvList, soshinFilePath, resultClass) Then
                 Return resultClass
             End If
 
             '制御レコードのチェックを行う
-            'A-7-4-2
             If Not CheckControlRecordCount(csvList(CONTROL_RECORD_ROW_NO - 1), soshinFilePath, resultClass) Then
                 Return resultClass
             End If
 
             '制御レコード項目のチェックを行う
-            'A-7-4-3
             If Not CheckControlRecordKomoku(csvList(CONTROL_RECORD_ROW_NO - 1), soshinFilePath, jigyoshoBango, resultClass) Then
                 Return resultClass
             End If
 
-            'A-7-4-4
             'データレコード行数のチェックを行う
             '１つのファイルに１～複数のデータレコードが設定されていることを想定する
             If Not CheckDataRecordForm(csvList, soshinFilePath, resultClass) Then
                 Return resultClass
             End If
 
-            'A-7-4-5
             '請求情報定義ファイル情報にて、必須性、桁数チェックを行う
             If Not CheckDataRecordKomoku(csvList, soshinFilePath, serviceTeikyoNengetsuList, resultClass) Then
                 Return resultClass
@@ -555,7 +528,6 @@ Public Class SendShomeiLogic
             SetDataShubetsuDictionary(soshinFilePath, shoruiMeiCountDic, dataShubetsuHaveDic)
         Next
 
-        'A-7-4-7
         SetResultCheckSeikyuFile(shoruiMeiCountDic, serviceTeikyoNengetsuList, dataShubetsuHaveDic, resultClass)
 
         Return resultClass
@@ -882,7 +854,6 @@ Public Class SendShomeiLogic
         Return True
     End Function
 
-    'A-7-4-4(3)
     Private Shared Function CheckDataRecordKokanJohoShikibetsuNo(ByVal dataRecordRow As String(), ByVal rowNo As Integer, ByVal soshinFilePath As String, ByRef kokanJohoShikibetsuBango As String, ByVal resultClass As SeikyuuJouhouCheckResult) As Boolean
         Dim kokanJohoShikibetsuBangoTemp As String = Nothing
 
@@ -988,7 +959,6 @@ Public Class SendShomeiLogic
                 dataRecordShubetsuCode = csvList(i)(RECORD_SHUBETSU_CODE_COLUMN_NO - 1)
             End If
 
-            'A-7-4-5
             '請求情報定義ファイル情報にて、必須性、桁数チェックを行う
             Dim row = From ds In seikyuInfoDefinitionDataSet.KomokuDef _
                             Where ds.RecordShubetsuCode = dataRecordShubetsuCode And ds.KokanJohoShikibetsuBango = kokanJohoShikibetsuBango
