@@ -142,11 +142,9 @@ namespace com.pelvitia.mc.s1.cl
                 XmlElement rootElement = xml.DocumentElement;
 
                 //申請書ブロックの追加
-                XmlNode node2;
                 // The structure file must contain /構成管理情報/申請書, or the import fails and ends as
                 // 537133058. The copied block is appended after 構成管理.
-                node2 = xml.ImportNode(seikanXml.SelectSingleNode("/構成管理情報/申請書"), true);
-                rootElement.AppendChild(node2);
+                rootElement.AppendChild(xml.ImportNode(seikanXml.SelectSingleNode("/構成管理情報/申請書"), true));
 
                 //申請書ブロックの属性を追加する
                 XmlAttribute xmlAttributeShinsei = xml.CreateAttribute("Id");

@@ -179,9 +179,7 @@ namespace com.pelvitia.mc.s1.cl
                 // The XML is serialized into memory first so that only encrypted bytes ever reach
                 // the target file.
                 document.Save(ms);
-                Byte[] bms = ms.ToArray(); 
-
-                data = eSig_.Encrypt(key.Key, bms);
+                data = eSig_.Encrypt(key.Key, ms.ToArray());
                 
                 // WriteAllBytes replaces any existing file at filepath.
                 File.WriteAllBytes(filepath, data);

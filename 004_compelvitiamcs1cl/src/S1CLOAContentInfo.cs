@@ -37,7 +37,7 @@ namespace com.pelvitia.mc.s1.cl
         /// <summary>
         /// MIMEタイプ取得用キー
         /// </summary>
-        private const string CONTEXT_TYPE = "Content Type";
+        private const string CONTENT_TYPE = "Content Type";
 
         /// <summary>			
         /// クラス名称
@@ -72,16 +72,16 @@ namespace com.pelvitia.mc.s1.cl
                 data_ = data;
 
                 //ファイルパスからファイル名を抜き出す
-                int periodSep = path.LastIndexOf("\\");
+                int sepIndex = path.LastIndexOf("\\");
                 // Only a backslash counts as a separator. "C:\\in\\a.tar.gz" gives "a.tar.gz", and
                 // a path with no backslash gives an empty name.
-                string fileName = periodSep >= 0 ? path.Substring(periodSep + 1) : "";
+                string fileName = sepIndex >= 0 ? path.Substring(sepIndex + 1) : "";
 
                 //ファイル名から拡張子を抜き出す
-                periodSep = fileName.LastIndexOf(".");
+                sepIndex = fileName.LastIndexOf(".");
                 // Only the text after the last period is used, so "a.tar.gz" gives "gz". A name
                 // without a period gives an empty extension.
-                string ext = periodSep >= 0 ? fileName.Substring(periodSep + 1) : "";
+                string ext = sepIndex >= 0 ? fileName.Substring(sepIndex + 1) : "";
 
                 //拡張子に対応したＭＩＭＥタイプを、レジストリから取得する
                 type_ = getContentType(ext);
@@ -142,12 +142,12 @@ namespace com.pelvitia.mc.s1.cl
                 data_ = File.ReadAllBytes(path);
 
                 //ファイルパスからファイル名を抜き出す
-                int periodSep = path.LastIndexOf("\\");
-                string fileName = periodSep >= 0 ? path.Substring(periodSep + 1) : "";
+                int sepIndex = path.LastIndexOf("\\");
+                string fileName = sepIndex >= 0 ? path.Substring(sepIndex + 1) : "";
 
                 //ファイル名から拡張子を抜き出す
-                periodSep = fileName.LastIndexOf(".");
-                string ext = periodSep >= 0 ? fileName.Substring(periodSep + 1) : "";
+                sepIndex = fileName.LastIndexOf(".");
+                string ext = sepIndex >= 0 ? fileName.Substring(sepIndex + 1) : "";
 
                 //拡張子に対応したＭＩＭＥタイプを、レジストリから取得する
                 type_ = getContentType(ext);
@@ -237,7 +237,7 @@ namespace com.pelvitia.mc.s1.cl
                 {
                     // The cast expects a string value; a value of any other type throws and ends
                     // as 537329665.
-                    string mime = (string)cr.GetValue(CONTEXT_TYPE, "");
+                    string mime = (string)cr.GetValue(CONTENT_TYPE, "");
 
                     if (mime != null && mime.Length != 0)
                     {

@@ -22,9 +22,9 @@ namespace com.pelvitia.mc.s1.cl
         /// <summary>请求方法。</summary>
         private const string METHOD = "POST";
         /// <summary>内容类型（x-www-form-urlencoded）。</summary>
-        private const string CONTEXTTYPE = "application/x-www-form-urlencoded";
+        private const string CONTENT_TYPE = "application/x-www-form-urlencoded";
         /// <summary>内容类型（multipart/form-data）。</summary>
-        private const string CONTEXTTYPE_MULTIPART = "multipart/form-data; boundary={0}";
+        private const string CONTENT_TYPE_MULTIPART = "multipart/form-data; boundary={0}";
 
         /// <summary>multipart边界字符串（---------------------------）。</summary>
         private const string BOUNDARY = "---------------------------{0}";
@@ -347,7 +347,7 @@ namespace com.pelvitia.mc.s1.cl
                     OutputProxyInfo(proxy_);
                 }
                 webreq.Method = METHOD;
-                webreq.ContentType = CONTEXTTYPE;
+                webreq.ContentType = CONTENT_TYPE;
                 
                 /* HTTPのバージョンの指定 */
                 webreq.ProtocolVersion = HttpVersion.Version11;
@@ -535,7 +535,7 @@ namespace com.pelvitia.mc.s1.cl
                     OutputProxyInfo(proxy_);
                 }
                 webreq.Method = METHOD;
-                webreq.ContentType = string.Format(CONTEXTTYPE_MULTIPART, boundary);
+                webreq.ContentType = string.Format(CONTENT_TYPE_MULTIPART, boundary);
                 
                 /* HTTPのバージョンの指定 */
                 webreq.ProtocolVersion = HttpVersion.Version11;

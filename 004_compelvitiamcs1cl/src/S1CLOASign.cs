@@ -448,7 +448,7 @@ namespace com.pelvitia.mc.s1.cl
 
                 ArrayList eRef = new ArrayList();
 
-                // For Envelobed XMLの署名対象単位
+                // For Enveloped XMLの署名対象単位
                 ESigReference er = new ESigReference();
                 // An empty URI references the whole document, so the enveloped signature covers
                 // the entire XML.
@@ -484,23 +484,23 @@ namespace com.pelvitia.mc.s1.cl
                 ec.SetEnvelopedInfo(doc, rArray, et);
 
                 // 署名情報エレメントを作成
-                XmlNode singInfo = doc.CreateElement("署名情報");
+                XmlNode signInfo = doc.CreateElement("署名情報");
 
                 // 署名方式エレメントを作成
-                XmlNode singType = doc.CreateElement("署名方式");
+                XmlNode signType = doc.CreateElement("署名方式");
                 XmlText textType = doc.CreateTextNode("XML署名");
-                singType.AppendChild((XmlNode)textType);
-                singInfo.AppendChild(singType);
+                signType.AppendChild(textType);
+                signInfo.AppendChild(signType);
 
                 // 署名値エレメントを作成
-                XmlNode singData = doc.CreateElement("署名値");
-                singInfo.AppendChild(singData);
+                XmlNode signData = doc.CreateElement("署名値");
+                signInfo.AppendChild(signData);
 
                 // <documentElement>下に作成した署名情報エレメントを挿入
-                doc.DocumentElement.AppendChild(singInfo);
+                doc.DocumentElement.AppendChild(signInfo);
 
                 // 署名値を格納するエレメント
-                XmlElement sigValue = (XmlElement)singData;
+                XmlElement sigValue = (XmlElement)signData;
 
                 info = new ESigXmlInfoEx(ec, signerCert.Cert, sigValue);
 
@@ -510,12 +510,12 @@ namespace com.pelvitia.mc.s1.cl
                 // 署名アルゴリズム（省略した場合 RSASHA1 が適用される）
                 ESigConstants.SIGNATURE_ALGORITHM signAlgorithm = ESigConstants.SIGNATURE_ALGORITHM.RSASHA1;
                 // ハッシュアルゴリズム（省略した場合 SHA1 が適用される）
-                ESigConstants.DIGEST_ALGORITHM digist = ESigConstants.DIGEST_ALGORITHM.SHA1;
+                ESigConstants.DIGEST_ALGORITHM digest = ESigConstants.DIGEST_ALGORITHM.SHA1;
                 // The defaults assigned above are overwritten through the out parameters; they
                 // only document the values used if omitted.
-                signerCert.getSignatureAlgorithm(out signAlgorithm, out digist);
+                signerCert.getSignatureAlgorithm(out signAlgorithm, out digest);
                 info.Signature = signAlgorithm;
-                info.Digest = digist;
+                info.Digest = digest;
             }
             catch (S1CLOAException)
             {
@@ -695,7 +695,7 @@ namespace com.pelvitia.mc.s1.cl
                 string dn = ((X509Certificate)cert).Subject + ",";
 
                 // フラグメント単位で配列に格納
-                bool flgIsKagiKakkoNaka = false;                    // 引用符の中にいるかどうかを切り分けるフラグ
+                bool inQuotes = false;                    // 引用符の中にいるかどうかを切り分けるフラグ
                 int fl_item_start = 0;                              // フラグメント中の項目の開始位置
                 for (int fl_i = 0; fl_i < dn.Length; fl_i++)
                 {
@@ -706,16 +706,16 @@ namespace com.pelvitia.mc.s1.cl
                     if (wordChar == '"')
                     {
                         // 対応する引用符が来たら閉じる
-                        if (flgIsKagiKakkoNaka == true)
+                        if (inQuotes == true)
                         {
-                            flgIsKagiKakkoNaka = false;
+                            inQuotes = false;
                         }
                         else
                         {
-                            flgIsKagiKakkoNaka = true;
+                            inQuotes = true;
                         }
                     }
-                    else if (wordChar == ',' && flgIsKagiKakkoNaka == false)
+                    else if (wordChar == ',' && inQuotes == false)
                     {
                         // カンマが来て、引用符の外にいる場合
                         String[] kv = dn.Substring(fl_item_start, fl_i - fl_item_start).Split(new char[] { '=' });

@@ -16,11 +16,11 @@ namespace com.pelvitia.mc.s1.cl
         /// </summary>
         public static void setTlsProtocol()
         {
-            if (!System.Net.ServicePointManager.SecurityProtocol.HasFlag((Enum) System.Net.SecurityProtocolType.Tls11))
+            if (!System.Net.ServicePointManager.SecurityProtocol.HasFlag(System.Net.SecurityProtocolType.Tls11))
             {
                 System.Net.ServicePointManager.SecurityProtocol |= System.Net.SecurityProtocolType.Tls11;
             }
-            if (!System.Net.ServicePointManager.SecurityProtocol.HasFlag((Enum) System.Net.SecurityProtocolType.Tls12))
+            if (!System.Net.ServicePointManager.SecurityProtocol.HasFlag(System.Net.SecurityProtocolType.Tls12))
             {
                 System.Net.ServicePointManager.SecurityProtocol |= System.Net.SecurityProtocolType.Tls12;
             }
