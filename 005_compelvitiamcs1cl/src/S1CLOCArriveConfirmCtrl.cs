@@ -133,10 +133,10 @@ namespace com.pelvitia.mc.s1.cl
             }
             catch (Exception e)
             {
-                string e0061 = "S1CLM0992E";
-                string stryosinfo = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0061];
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 1, e0061, e.ToString());
-                throw new S1CLOCException(e0061, stryosinfo);
+                string messageCode = "S1CLM0992E";
+                string errorMessage = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[messageCode];
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 1, messageCode, e.ToString());
+                throw new S1CLOCException(messageCode, errorMessage);
             }
             S1CLCMLog.trace(className_, EXCEPTION_METHOD_NAME, 0, "EIXT");
         }
@@ -166,10 +166,9 @@ namespace com.pelvitia.mc.s1.cl
             }
             catch (Exception e)
             {
-                string e0062 = "S1CLM0902E";
-                string strwebview2 = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0062];
-                S1CLCMLog.error(className_, methodName, 1, e0062, e.ToString());
-                errorCode_ = e0062;
+                string messageCode = "S1CLM0902E";
+                S1CLCMLog.error(className_, methodName, 1, messageCode, e.ToString());
+                errorCode_ = messageCode;
             }
         }
 
@@ -235,9 +234,8 @@ namespace com.pelvitia.mc.s1.cl
             catch (Exception e1)
             {
                 // A failed delete is only logged. Closing continues and nothing is thrown.
-                string e0061 = "S1CLM0992E";
-                String stryosinfo = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0061];
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 1, e0061, e1.Message);
+                string messageCode = "S1CLM0992E";
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 1, messageCode, e1.Message);
             }
             S1CLCMLog.trace(className_, EXCEPTION_METHOD_NAME, 0, "EIXT");
         }
@@ -332,14 +330,14 @@ namespace com.pelvitia.mc.s1.cl
 
                         // gamenHtmlをBase64デコードして得たファイルを
                         // Webページ表示場所にHTMLファイルとして保存する
-                        string gamenHtml = Path.Combine(tempPath_, HTML_FILE);
+                        string gamenHtmlPath = Path.Combine(tempPath_, HTML_FILE);
                         // A missing "gamenHtml" entry or text that is not valid Base64 throws
                         // here. The general catch then reports S1CLM0992E. The file name is fixed,
                         // so each success overwrites the previous file in tempPath_.
                         byte[] arriveHtml = Convert.FromBase64String((string)arriveConfirmRet.shousaiJouhou["gamenHtml"]);
-                        File.WriteAllBytes(gamenHtml, arriveHtml);
+                        File.WriteAllBytes(gamenHtmlPath, arriveHtml);
                         // Recording the path lets FormClosed delete the file.
-                        tempHtmlPath_ = gamenHtml;
+                        tempHtmlPath_ = gamenHtmlPath;
 
                         //起動したフォームを非表示にする(一瞬だけ見せないため)
                         this.Hide();
@@ -357,10 +355,10 @@ namespace com.pelvitia.mc.s1.cl
                             }
                             catch (Exception ioe)
                             {
-                                string e0019 = "S1CLM0992E";
-                                String stryosinfo = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0019];
-                                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 3, e0019, ioe.Message);
-                                throw new S1CLOCException(e0019, stryosinfo);
+                                string messageCode = "S1CLM0992E";
+                                String errorMessage = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[messageCode];
+                                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 3, messageCode, ioe.Message);
+                                throw new S1CLOCException(messageCode, errorMessage);
                             }
                             finally
                             {
@@ -383,7 +381,7 @@ namespace com.pelvitia.mc.s1.cl
             }
             catch (S1CLOCException e1)
             {
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 4, e1.Code, (string)e1.Message);
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 4, e1.Code, e1.Message);
                 MessageBox.Show(string.Format(MESSAGE, labUrlStr_.Text, e1.Code, e1.Message)
                                         , global::com.pelvitia.mc.s1.cl.Properties.Settings.Default.ErrorCtrl_Msg
                                         , MessageBoxButtons.OK
@@ -411,15 +409,15 @@ namespace com.pelvitia.mc.s1.cl
             }
             catch (Exception e3)
             {
-                string e0019 = "S1CLM0992E";
-                string stryosinfo = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0019];
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 6, e0019, stryosinfo);
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 6, e0019, e3.ToString());
-                MessageBox.Show(string.Format(MESSAGE, labUrlStr_.Text, e0019, stryosinfo)
+                string messageCode = "S1CLM0992E";
+                string errorMessage = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[messageCode];
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 6, messageCode, errorMessage);
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 6, messageCode, e3.ToString());
+                MessageBox.Show(string.Format(MESSAGE, labUrlStr_.Text, messageCode, errorMessage)
                                         , global::com.pelvitia.mc.s1.cl.Properties.Settings.Default.ErrorCtrl_Msg
                                         , MessageBoxButtons.OK
                                         , MessageBoxIcon.Error);
-                errorCode_ = e0019;
+                errorCode_ = messageCode;
                 this.DialogResult = DialogResult.Cancel;
                 this.Close();
             }
@@ -441,10 +439,10 @@ namespace com.pelvitia.mc.s1.cl
             }
             catch (Exception ioe)
             {
-                string e0019 = "S1CLM0992E";
-                String stryosinfo = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0019];
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 1, e0019, ioe.ToString());
-                throw new S1CLOCException(e0019, stryosinfo);
+                string messageCode = "S1CLM0992E";
+                String errorMessage = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[messageCode];
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 1, messageCode, ioe.ToString());
+                throw new S1CLOCException(messageCode, errorMessage);
             }
             S1CLCMLog.trace(className_, EXCEPTION_METHOD_NAME, 0, "EIXT");
         }
@@ -689,10 +687,10 @@ namespace com.pelvitia.mc.s1.cl
 
                     // gamenHtmlをBase64デコードして得たファイルを
                     // Webページ表示場所にHTMLファイルとして保存する
-                    string gamenHtml = Path.Combine(tempPath_, HTML_FILE);
+                    string gamenHtmlPath = Path.Combine(tempPath_, HTML_FILE);
                     byte[] arriveHtml = Convert.FromBase64String((string)arriveConfirmRet.shousaiJouhou["gamenHtml"]);
-                    File.WriteAllBytes(gamenHtml, arriveHtml);
-                    tempHtmlPath_ = gamenHtml;
+                    File.WriteAllBytes(gamenHtmlPath, arriveHtml);
+                    tempHtmlPath_ = gamenHtmlPath;
 
                     //起動したフォームを非表示にする(一瞬だけ見せないため)
                     this.Hide();
@@ -718,10 +716,10 @@ namespace com.pelvitia.mc.s1.cl
                         }
                         catch (Exception ioe)
                         {
-                            string e0019 = "S1CLM0992E";
-                            String stryosinfo = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[e0019];
-                            S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 3, e0019, ioe.ToString());
-                            throw new S1CLOCException(e0019, stryosinfo);
+                            string messageCode = "S1CLM0992E";
+                            String errorMessage = (string)global::com.pelvitia.mc.s1.cl.Properties.Settings.Default[messageCode];
+                            S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 3, messageCode, ioe.ToString());
+                            throw new S1CLOCException(messageCode, errorMessage);
                         }
                     }
                 }
@@ -736,7 +734,7 @@ namespace com.pelvitia.mc.s1.cl
             }
             catch (S1CLOCException e1)
             {
-                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 4, e1.Code, (string)e1.Message);
+                S1CLCMLog.error(className_, EXCEPTION_METHOD_NAME, 4, e1.Code, e1.Message);
                 if (!isSilentMode_)
                 {
                     MessageBox.Show(string.Format(MESSAGE, labUrlStr_.Text, e1.Code, e1.Message)

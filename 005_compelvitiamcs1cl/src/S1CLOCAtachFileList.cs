@@ -113,12 +113,12 @@ namespace com.pelvitia.mc.s1.cl
                     // 指定された添付ファイルが存在しない場合はエラー
                     if (!string.IsNullOrEmpty((string)datas[i]) && !File.Exists((string)datas[i]))
                     {
-                        string method_Name = "S1CLM0010E";
+                        string messageCode = "S1CLM0010E";
                         // The placeholder in the configured message is replaced with the path of
                         // the missing file.
-                        string errorMsg = ((string)Properties.Settings.Default[method_Name]).Replace("【添付ファイル名】", (string)datas[i]);
-                        S1CLCMLog.error(className_, METHOD_NAME, 3, method_Name, errorMsg);
-                        throw new S1CLOCException(method_Name, errorMsg);
+                        string errorMsg = ((string)Properties.Settings.Default[messageCode]).Replace("【添付ファイル名】", (string)datas[i]);
+                        S1CLCMLog.error(className_, METHOD_NAME, 3, messageCode, errorMsg);
+                        throw new S1CLOCException(messageCode, errorMsg);
                     }
 
                     string strFileKey = dt.Tables[0].Columns[i].ColumnName;

@@ -23,7 +23,7 @@ namespace com.pelvitia.mc.s1.cl
         /// <summary>エラーコード</summary>
         private string errorCode_;
         /// <summary>署名用オブジェクト</summary>
-        private S1CLOASign cert_;
+        private S1CLOASign signer_;
         /// <summary>成功コード</summary>
         private const string SUCCESS_CODE = "0";
         /// <summary>エラーメッセージ</summary>
@@ -296,11 +296,11 @@ namespace com.pelvitia.mc.s1.cl
                 // picks the overload that signs the document alone.
                 if (attachFile_ == null)
                 {
-                    sign_ = cert_.sign(usingCert, doc_);
+                    sign_ = signer_.sign(usingCert, doc_);
                 }
                 else
                 {
-                    sign_ = cert_.sign(usingCert, doc_, attachFile_);
+                    sign_ = signer_.sign(usingCert, doc_, attachFile_);
                 }
                 // OK is the only result that comes with a filled sign_ value.
                 DialogResult = System.Windows.Forms.DialogResult.OK;
@@ -392,16 +392,16 @@ namespace com.pelvitia.mc.s1.cl
             try
             {
                 // Created once and reused on each redisplay.
-                if (cert_ == null)
+                if (signer_ == null)
                 {
-                    cert_ = new S1CLOASign();               	// 証明書の署名オブジェクトをインスタンス化
+                    signer_ = new S1CLOASign();               	// 証明書の署名オブジェクトをインスタンス化
                 }
 
                 StringCollection issuers = Settings.Default.CertCond_Issuer;
                 bool latest = Settings.Default.CertCond_Latest;
                 // Candidates are filtered by the configured issuers, the latest-only flag and the
                 // user ID.
-                S1CLOACertList certList = cert_.getCertList(issuers, latest, this.userID_);    // 証明書一覧取得
+                S1CLOACertList certList = signer_.getCertList(issuers, latest, this.userID_);    // 証明書一覧取得
                 int certNum = certList.Count;   	                // 証明書数
                 // With no certificates, the dialog stays open with an empty list in normal mode
                 // and errorCode_ unchanged. In silent mode it throws instead, so the caller closes
@@ -411,13 +411,12 @@ namespace com.pelvitia.mc.s1.cl
                     btnSign.Enabled = false;
                     lsvCertList_.Items.Clear();
                     string ERRORCODE = "S1CLM0021E";                // 署名可能な証明書が存在しなかった場合
-                    // This local MESSAGE hides the class format constant. The text comes from the
-                    // setting whose name equals the error code.
-                    string MESSAGE = (string)Settings.Default[ERRORCODE];
-                    S1CLCMLog.error(className_, METHOD_NAME, 1, ERRORCODE, MESSAGE);
+                    // The text comes from the setting whose name equals the error code.
+                    string message = (string)Settings.Default[ERRORCODE];
+                    S1CLCMLog.error(className_, METHOD_NAME, 1, ERRORCODE, message);
                     if (isSilentMode_)
                     {
-                        throw new S1CLOCException(ERRORCODE, MESSAGE);
+                        throw new S1CLOCException(ERRORCODE, message);
                     }
                     return;
                 }
@@ -430,11 +429,11 @@ namespace com.pelvitia.mc.s1.cl
 
                     if (attachFile_ == null)
                     {
-                        sign_ = cert_.sign(certList[0], doc_);  
+                        sign_ = signer_.sign(certList[0], doc_);  
                     }
                     else
                     {
-                        sign_ = cert_.sign(certList[0], doc_, attachFile_);  
+                        sign_ = signer_.sign(certList[0], doc_, attachFile_);  
                     }
                     DialogResult = DialogResult.OK;
                     Close();
@@ -446,9 +445,9 @@ namespace com.pelvitia.mc.s1.cl
                     if (isSilentMode_)
                     {
                         string ERRORCODE = "S1CLM0035E";                // サイレントモードで起動された場合
-                        string MESSAGE = (string)Settings.Default[ERRORCODE];
-                        S1CLCMLog.error(className_, METHOD_NAME, 2, ERRORCODE, MESSAGE);
-                        throw new S1CLOCException(ERRORCODE, MESSAGE);
+                        string message = (string)Settings.Default[ERRORCODE];
+                        S1CLCMLog.error(className_, METHOD_NAME, 2, ERRORCODE, message);
+                        throw new S1CLOCException(ERRORCODE, message);
                     }
 
                     btnSign.Enabled = true;                         // [署名]ボタン操作可
@@ -492,10 +491,10 @@ namespace com.pelvitia.mc.s1.cl
             catch (S1CLOAException ex)
             {
                 string ERRORCODE = "S1CLM0023E";
-                string MESSAGE = (string)Settings.Default[ERRORCODE];
-                S1CLCMLog.error(className_, METHOD_NAME, 3, ERRORCODE, MESSAGE);
+                string message = (string)Settings.Default[ERRORCODE];
+                S1CLCMLog.error(className_, METHOD_NAME, 3, ERRORCODE, message);
                 S1CLCMLog.error(className_, METHOD_NAME, 3, ex.Code, ex.ToString());
-                throw new S1CLOCException(ERRORCODE, MESSAGE);
+                throw new S1CLOCException(ERRORCODE, message);
             }
             catch (S1CLOCException)
             {
@@ -504,10 +503,10 @@ namespace com.pelvitia.mc.s1.cl
             catch (Exception ex)
             {
                 string ERRORCODE = "S1CLM0023E";
-                string MESSAGE = (string)Settings.Default[ERRORCODE];
-                S1CLCMLog.error(className_, METHOD_NAME, 4, ERRORCODE, MESSAGE);
+                string message = (string)Settings.Default[ERRORCODE];
+                S1CLCMLog.error(className_, METHOD_NAME, 4, ERRORCODE, message);
                 S1CLCMLog.error(className_, METHOD_NAME, 4, ERRORCODE, ex.ToString());
-                throw new S1CLOCException(ERRORCODE, MESSAGE);
+                throw new S1CLOCException(ERRORCODE, message);
             }
             S1CLCMLog.trace(className_, METHOD_NAME, 0, "EIXT");
         }

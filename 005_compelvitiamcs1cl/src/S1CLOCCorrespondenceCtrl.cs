@@ -135,10 +135,10 @@ namespace com.pelvitia.mc.s1.cl
         {
 
             // メソッド名
-            string mathodName_ = nameof(btnCancel_Click);
+            string methodName_ = nameof(btnCancel_Click);
 
             // ログ出力
-            S1CLCMLog.trace(className_, mathodName_, 0, "ENTER");
+            S1CLCMLog.trace(className_, methodName_, 0, "ENTER");
 
             // A user cancel reports No. Cancel as a result is used only for exceptions, so callers
             // can tell a user cancel from an error.
@@ -160,7 +160,7 @@ namespace com.pelvitia.mc.s1.cl
             catch (S1CLOCException ex)
             {
                 // エラーログ
-                S1CLCMLog.error(className_, mathodName_, 1, 0, ex.Message);
+                S1CLCMLog.error(className_, methodName_, 1, 0, ex.Message);
 
                 // サイレントモードでない場合
                 if (!isSilentMode_)
@@ -190,7 +190,7 @@ namespace com.pelvitia.mc.s1.cl
                 string errorMessage = Settings.Default[messageCode].ToString();
 
                 // エラーログ（エラーを引き継ぐ）
-                S1CLCMLog.error(className_, mathodName_, 2, messageCode, ex.Message);
+                S1CLCMLog.error(className_, methodName_, 2, messageCode, ex.Message);
 
                 // サイレントモードでない場合
                 if (!isSilentMode_)
@@ -214,7 +214,7 @@ namespace com.pelvitia.mc.s1.cl
             }
 
             // ログ出力
-            S1CLCMLog.trace(className_, mathodName_, 0, "EIXT");
+            S1CLCMLog.trace(className_, methodName_, 0, "EIXT");
 
         }
 

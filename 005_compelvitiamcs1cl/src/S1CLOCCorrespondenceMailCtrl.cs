@@ -81,11 +81,6 @@ namespace com.pelvitia.mc.s1.cl
         /// コンストラクタ
         /// </summary>
         /// <param name="dispCondition"></param>
-        /// <history>
-        /// <para type="omt1">
-        /// 2016.02.17 検証対応(タスク520）
-        /// </para>
-        /// </history>
         public S1CLOCCorrespondenceMailCtrl(Char dispCondition)
         {
 
@@ -175,11 +170,6 @@ namespace com.pelvitia.mc.s1.cl
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
-        /// <history>
-        /// <para type="imp1">
-        /// 2016.02.17 検証対応(タスク520）
-        /// </para>
-        /// </history>
         private void btnCancel_Click(object sender, EventArgs e)
         {
             string methodName = "btnCancel_Click";

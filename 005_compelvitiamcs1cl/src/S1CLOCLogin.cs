@@ -243,7 +243,7 @@ namespace com.pelvitia.mc.s1.cl
                     // before the response is examined.
                     this.setConnctFromDialog();
 
-                    // 応答結果に設定されているセッションIDの確認 - Session_Id_Wrong調査のため 2015.07.13
+                    // 応答結果に設定されているセッションIDの確認
                     if (!string.IsNullOrEmpty(login.SessionID) && !login.SessionID.Equals(sessionId_))
                     {
                         sessionId_ = login.SessionID;
@@ -258,7 +258,7 @@ namespace com.pelvitia.mc.s1.cl
                     // ユーザＩＤが使われている場合は警告
                     if (response.kekkaCode.Equals("S1MNM0030E") || response.kekkaCode.Equals("S1KNM0003E"))
                     {
-                        S1CLCMLog.warn(className_, METHOD_NAME, 1, response.kekkaCode.ToString(),
+                        S1CLCMLog.warn(className_, METHOD_NAME, 1, response.kekkaCode,
                             (string)response.shousaiJouhou["message"]);
                         System.Windows.Forms.MessageBox.Show(string.Format(MESSAGE, servletUrl_, response.kekkaCode, response.shousaiJouhou["message"]),
                             Properties.Settings.Default.ErrorCtrl_Msg, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error);
@@ -268,7 +268,7 @@ namespace com.pelvitia.mc.s1.cl
                     // 警告時、ユーザの許可を得るまで強制ログインする
                     else if (response.kekkaCode.EndsWith(WARN_CODE))
                     {
-                        S1CLCMLog.warn(className_, METHOD_NAME, 2, response.kekkaCode.ToString(),
+                        S1CLCMLog.warn(className_, METHOD_NAME, 2, response.kekkaCode,
                                     (string)response.shousaiJouhou["message"]);
                         if (System.Windows.Forms.MessageBox.Show(string.Format(MESSAGE, servletUrl_, response.kekkaCode, response.shousaiJouhou["message"]),
                                 Properties.Settings.Default.ErrorCtrl_Msg, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Warning) == DialogResult.Yes)
@@ -295,7 +295,7 @@ namespace com.pelvitia.mc.s1.cl
                 // 認証失敗時はメッセージ表示
                 if (response.kekkaCode.EndsWith(ERROR_CODE) || response.kekkaCode.EndsWith(SERVER_ERROR_CODE))
                 {
-                    S1CLCMLog.error(className_, METHOD_NAME, 3, response.kekkaCode.ToString(),
+                    S1CLCMLog.error(className_, METHOD_NAME, 3, response.kekkaCode,
                         (string)response.shousaiJouhou["message"]);
 
                     if (!isSilentMode_)
@@ -398,7 +398,7 @@ namespace com.pelvitia.mc.s1.cl
 
                     this.setConnctFromDialog();
 
-                    // 応答結果に設定されているセッションIDの確認 - Session_Id_Wrong調査のため 2015.07.13
+                    // 応答結果に設定されているセッションIDの確認
                     if (!string.IsNullOrEmpty(login.SessionID) && !login.SessionID.Equals(sessionId_))
                     {
                         sessionId_ = login.SessionID;
@@ -412,7 +412,7 @@ namespace com.pelvitia.mc.s1.cl
                     // ユーザＩＤが使われている場合は警告
                     if (response.kekkaCode.Equals("S1MNM0030E") || response.kekkaCode.Equals("S1KNM0003E"))
                     {
-                        S1CLCMLog.warn(className_, METHOD_NAME, 1, response.kekkaCode.ToString(),
+                        S1CLCMLog.warn(className_, METHOD_NAME, 1, response.kekkaCode,
                             (string)response.shousaiJouhou["message"]);
 
                         // In silent mode no dialog can be shown, so the in-use ID returns No with
@@ -435,7 +435,7 @@ namespace com.pelvitia.mc.s1.cl
                     // 警告時、ユーザの許可を得るまで強制ログインする
                     else if (response.kekkaCode.EndsWith(WARN_CODE))
                     {
-                        S1CLCMLog.warn(className_, METHOD_NAME, 2, response.kekkaCode.ToString(),
+                        S1CLCMLog.warn(className_, METHOD_NAME, 2, response.kekkaCode,
                                     (string)response.shousaiJouhou["message"]);
 
                         DialogResult result = DialogResult.No;
@@ -486,7 +486,7 @@ namespace com.pelvitia.mc.s1.cl
             // 認証失敗時はメッセージ表示
                 if (response.kekkaCode.EndsWith(ERROR_CODE) || response.kekkaCode.EndsWith(SERVER_ERROR_CODE))
                 {
-                    S1CLCMLog.error(className_, METHOD_NAME, 3, response.kekkaCode.ToString(),
+                    S1CLCMLog.error(className_, METHOD_NAME, 3, response.kekkaCode,
                         (string)response.shousaiJouhou["message"]);
 
                     if (!isSilentMode_)

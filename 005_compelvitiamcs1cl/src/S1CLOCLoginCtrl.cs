@@ -39,9 +39,8 @@ namespace com.pelvitia.mc.s1.cl
         public S1CLOCLoginCtrl()
         {
             this.className_ = this.GetType().Name;
-            string BLANK = "";
             string methodName = "S1CLOCLoginCtrl";
-            S1CLCMLog.trace(this.className_, methodName, 0, "ENTER" + BLANK);
+            S1CLCMLog.trace(this.className_, methodName, 0, "ENTER");
             try
             {
                 this.InitializeComponent();
@@ -58,7 +57,7 @@ namespace com.pelvitia.mc.s1.cl
                     messageId, e.Message);
                 throw new S1CLOCException(messageId, resultMessage);
             }
-            S1CLCMLog.trace(this.className_, methodName, 0, "EIXT" + BLANK);
+            S1CLCMLog.trace(this.className_, methodName, 0, "EIXT");
         }
              
         public string ServletUrl
@@ -104,20 +103,20 @@ namespace com.pelvitia.mc.s1.cl
         {
             set
             {
-                bool isTakeIn = false;
+                bool lockUserId = false;
                 if (this.txbUserID_.Text.Equals(String.Empty))
                 {
-                    isTakeIn = false;
+                    lockUserId = false;
                 }
                 else if (value.Equals("TRUE"))
                 {
-                    isTakeIn = true;
+                    lockUserId = true;
                 }
                 else
                 {
-                    isTakeIn = false;
+                    lockUserId = false;
                 }
-                if (isTakeIn)
+                if (lockUserId)
                 {
                     //ログインユーザーID変更不可の場合
                     this.txbUserID_.ReadOnly = true;

@@ -18,7 +18,7 @@ namespace com.pelvitia.mc.s1.cl
         /// <summary>
         /// Holds only "TRUE" or "FALSE" once the constructor returns normally.
         /// </summary>
-        private string disableUseridEdit_;                           //ユーザＩＤ編集不可フラグ　―　190
+        private string disableUseridEdit_;                           //ユーザＩＤ編集不可フラグ
         
         //--- プロパティ --------------------------------------------
         /// <summary>ユーザID情報のアクセッサ</summary>
@@ -50,28 +50,27 @@ namespace com.pelvitia.mc.s1.cl
         {
             className_ = GetType().Name;
             string METHOD_NAME = "S1CLOCLoginParamFile";
-            string logWork = string.Format("ENTER  filePath={0}", filePath);
-            S1CLCMLog.trace(className_, METHOD_NAME, 0, logWork);
+            S1CLCMLog.trace(className_, METHOD_NAME, 0, string.Format("ENTER  filePath={0}", filePath));
 
             // ログイン情報ファイルが指定されていない場合はユーザID/パスワードをブランクとする
-            // また、ユーザID編集不可フラグは「FALSE」とする    - 190
+            // また、ユーザID編集不可フラグは「FALSE」とする
             if ((filePath == null) || (filePath.Length == 0))
             {
                 S1CLCMLog.info(className_, METHOD_NAME, 0, "ログイン情報ファイル名がnull、または空文字です。");
                 userid_ = "";
                 password_ = "";
-                disableUseridEdit_ = "FALSE";         // 190
+                disableUseridEdit_ = "FALSE";
                 return;
             }
 
             // ログイン情報ファイルが存在しない場合はユーザID/パスワードをブランクとする
-            // また、ユーザID編集不可フラグは「FALSE」とする    - 190
+            // また、ユーザID編集不可フラグは「FALSE」とする
             if (!File.Exists(filePath))
             {
                 S1CLCMLog.warn(className_, METHOD_NAME, 0, "", "ログイン情報ファイルが存在しません。ログイン認証画面を表示します。");
                 userid_ = "";
                 password_ = "";
-                disableUseridEdit_ = "FALSE";       // 190
+                disableUseridEdit_ = "FALSE";
                 return;
             }
 

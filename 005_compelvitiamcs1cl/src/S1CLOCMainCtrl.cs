@@ -56,12 +56,12 @@ namespace com.pelvitia.mc.s1.cl
         const string KEY_PROXY_AUTH = "proxyAuth";
 
         /// <summary>
-        /// modulesVerionInfoキー
+        /// moduleVersionInfoキー
         /// </summary>
         const string KEY_MODULE_VERSIONINFO = "moduleVersionInfo";
 
         /// <summary>
-        /// log_file_deleteキー
+        /// logFileDeleteキー
         /// </summary>
         const string KEY_LOG_DELETE = "logFileDelete";
 
@@ -82,7 +82,7 @@ namespace com.pelvitia.mc.s1.cl
             Boolean proceed_end_process = false;
             S1CLOASecretKey secret_key = null;
             String tool_result_path = "";
-            String login_result_path = "";
+            String receive_result_path = "";
             String user_id = "";
             String password = "";
             Boolean login_success = false;
@@ -98,7 +98,7 @@ namespace com.pelvitia.mc.s1.cl
             String app_folder = null;
             bool exist_app_folder_invalid = false;
 
-            Boolean useProxy; // プロキシ使用するか？
+            Boolean useProxyAuth; // プロキシ使用するか？
 
             //-- 一時ファイルリスト
             ArrayList tmpFileList;
@@ -209,7 +209,7 @@ namespace com.pelvitia.mc.s1.cl
             }
 
             // プロキシデフォルト設定
-            useProxy = false;
+            useProxyAuth = false;
             try
             {
                 // Only the value 1 requires proxy authentication. A missing key or a non-numeric
@@ -217,12 +217,12 @@ namespace com.pelvitia.mc.s1.cl
                 if (int.Parse(settings[KEY_PROXY_AUTH]) == 1)
                 {
                     S1CLCMLog.trace(className_, methodName, 0, "Proxy認証必要");
-                    useProxy = true;
+                    useProxyAuth = true;
                 }
                 else
                 {
                     S1CLCMLog.trace(className_, methodName, 0, "Proxy認証不要");
-                    useProxy = false;
+                    useProxyAuth = false;
                 }
             }
             catch (Exception e)
@@ -230,7 +230,7 @@ namespace com.pelvitia.mc.s1.cl
                 S1CLCMLog.trace(className_, methodName, 0, "Proxy認証不要(エラー発生)");
                 S1CLCMLog.trace(className_, methodName, 0, e.Message);
                 S1CLCMLog.trace(className_, methodName, 0, e.ToString());
-                useProxy = false;
+                useProxyAuth = false;
             }
 
             // テンポラリファイルリスト
@@ -298,11 +298,10 @@ namespace com.pelvitia.mc.s1.cl
                         S1CLCMLog.error(className_, methodName, 1, e.Code, e.Message);
                         // A failed parameter check returns 5 without writing an error file,
                         // because the error file path may not be known yet.
-                        int prgram_end_code = 5;
                         errorCode = "S1CLM0024I";
                         errorMessage = (string)setting[errorCode];
                         DispErrorMsg("", errorCode, errorMessage);
-                        return prgram_end_code;
+                        return 5;
                     }
                     catch (System.Exception e)
                     {
@@ -404,7 +403,7 @@ namespace com.pelvitia.mc.s1.cl
 
                     loginParamFile = new S1CLOCLoginParamFile(clparam.LoginFile, secret_key);
                     tool_result_path = clparam.ToolResultFile;
-                    login_result_path = clparam.ReceiveResultFile;
+                    receive_result_path = clparam.ReceiveResultFile;
                 }
                 catch (S1CLOCException e)
                 {
@@ -427,7 +426,7 @@ namespace com.pelvitia.mc.s1.cl
                 // プロキシ認証ファイル
                 String proxyParam_userid = null;
                 String proxyParam_password = null;
-                if (useProxy)
+                if (useProxyAuth)
                 {
                     try
                     {
@@ -518,9 +517,9 @@ namespace com.pelvitia.mc.s1.cl
                         S1CLCMLog.trace(className_, methodName, 0, "Proxy URI = Server URI  Proxyを使用しない設定にします。");
                         System.Net.WebRequest.DefaultWebProxy = null;
                         proxy = null;
-                        if (useProxy)
+                        if (useProxyAuth)
                         {
-                            useProxy = false;
+                            useProxyAuth = false;
                             S1CLCMLog.trace(className_, methodName, 0, "Proxyを使用しないため、Proxy認証不要に変更します。");
                         }
                     }
@@ -553,7 +552,7 @@ namespace com.pelvitia.mc.s1.cl
                 // 手続情報取得処理
                 do
                 {
-                    if (useProxy)
+                    if (useProxyAuth)
                     {
                         // プロキシ認証画面表示
                         proxyCtrl = null;
@@ -603,10 +602,7 @@ namespace com.pelvitia.mc.s1.cl
                         {
                             S1CLCMLog.trace(className_, methodName, 0, "Proxy認証画面で[認証]ボタンをクリック。またはProxy認証ファイル。");
                             // Proxy に対し 渡す
-                            String user = proxyCtrl.UserID;
-                            String pass = proxyCtrl.Password;
-                            NetworkCredential cre = new NetworkCredential(user, pass);
-                            proxy.Credentials = cre;
+                            proxy.Credentials = new NetworkCredential(proxyCtrl.UserID, proxyCtrl.Password);
                         }
                         else if (result_proxy == System.Windows.Forms.DialogResult.No)
                         {
@@ -750,7 +746,7 @@ namespace com.pelvitia.mc.s1.cl
                 // number, matching the AUTH_MODE constants. The second character, when '1', means
                 // the application must be signed. The code must therefore have at least two
                 // characters, or indexing [1] throws and the outer handler returns -1.
-                char result = shousai_code[0];
+                char auth_mode = shousai_code[0];
 
                 if (shousai_code[1].Equals('1'))
                 {
@@ -771,7 +767,7 @@ namespace com.pelvitia.mc.s1.cl
                     clparam.CooperationKind.Equals("03"))
                 {
                     // 認証方式が暗証番号であってはならない
-                    if (result.Equals('2'))
+                    if (auth_mode.Equals(AUTH_MODE_NUMBER))
                     {
                         DispErrorMsg(selected_url, "S1CLM0016E", (String)setting["S1CLM0016E"]);
                         S1CLCMLog.error(className_, methodName, 19, "S1CLM0016E", (String)setting["S1CLM0016E"]);
@@ -784,7 +780,7 @@ namespace com.pelvitia.mc.s1.cl
                 if (clparam.CooperationKind.Equals("06"))
                 {
                     // 認証方式が認証無しであってはならない
-                    if (result.Equals('0'))
+                    if (auth_mode.Equals(AUTH_MODE_NONE))
                     {
                         DispErrorMsg(selected_url, "S1CLM0016E", (String)setting["S1CLM0016E"]);
                         S1CLCMLog.error(className_, methodName, 20, "S1CLM0016E", (String)setting["S1CLM0016E"]);
@@ -797,7 +793,7 @@ namespace com.pelvitia.mc.s1.cl
                 if (clparam.CooperationKind.Equals("05"))
                 {
                     // 認証方式が認証無し、暗証番号の場合、エラー
-                    if (result.Equals('0') || result.Equals('2'))
+                    if (auth_mode.Equals(AUTH_MODE_NONE) || auth_mode.Equals(AUTH_MODE_NUMBER))
                     {
                         DispErrorMsg(selected_url, "S1CLM0016E", (String)setting["S1CLM0016E"]);
                         S1CLCMLog.error(className_, methodName, 21, "S1CLM0016E", (String)setting["S1CLM0016E"]);
@@ -821,7 +817,7 @@ namespace com.pelvitia.mc.s1.cl
                 }
 
                 //---画面制御分岐
-                switch (result)
+                switch (auth_mode)
                 {
                     //-- ログイン画面表示処理
                     case AUTH_MODE_ID:
@@ -1135,12 +1131,12 @@ namespace com.pelvitia.mc.s1.cl
                 }
 
                 //-- 添付ファイル一覧
-                S1CLOCAtachFileList cls = null;
+                S1CLOCAtachFileList attach_file_list = null;
                 try
                 {
                     S1CLCMLog.trace(className_, methodName, 0, "添付ファイル一覧取得");
-                    cls = clparam.getAttachFileList();
-                    tmpFileList.Add(cls.FilePath);
+                    attach_file_list = clparam.getAttachFileList();
+                    tmpFileList.Add(attach_file_list.FilePath);
                 }
                 catch (S1CLOCException e)
                 {
@@ -1218,7 +1214,7 @@ namespace com.pelvitia.mc.s1.cl
                         S1CLCMLog.trace(className_, methodName, 0, "委任状登録以外 XML構成管理化機能呼び出し");
                         app_doc = data.buildApplication(clparam.PartyCode,
                             youshikiShikibetsushi, youshikiVersion, youshikiMeishou,
-                            structure_xml_file, cls.Files);
+                            structure_xml_file, attach_file_list.Files);
                     }
                 }
                 catch (S1CLOAException e)
@@ -1247,25 +1243,25 @@ namespace com.pelvitia.mc.s1.cl
                 //--署名あり
                 if (shomei)
                 {
-                    S1CLOCCertCtrl form0c = null;
+                    S1CLOCCertCtrl cert_ctrl = null;
 
                     try
                     {
                         // The constructor that takes attachments is used only when the list has
                         // files, so attachments are part of the signing input only when there are
                         // any.
-                        if (cls != null && cls.Files.Count != 0)
+                        if (attach_file_list != null && attach_file_list.Files.Count != 0)
                         {
                             S1CLCMLog.trace(className_, methodName, 0, "添付ファイル有り 証明書管理画面制御呼び出し");
-                            form0c = new S1CLOCCertCtrl(app_doc, cls.Files, ulc_user_id);
+                            cert_ctrl = new S1CLOCCertCtrl(app_doc, attach_file_list.Files, ulc_user_id);
                         }
                         else
                         {
                             S1CLCMLog.trace(className_, methodName, 0, "添付ファイル無し 証明書管理画面制御呼び出し");
-                            form0c = new S1CLOCCertCtrl(app_doc, ulc_user_id);
+                            cert_ctrl = new S1CLOCCertCtrl(app_doc, ulc_user_id);
                         }
-                        form0c.FormBorderStyle = FormBorderStyle.SizableToolWindow;
-                        form0c.ServletUrl = selected_url;
+                        cert_ctrl.FormBorderStyle = FormBorderStyle.SizableToolWindow;
+                        cert_ctrl.ServletUrl = selected_url;
                     }
                     catch (S1CLOCException e)
                     {
@@ -1289,7 +1285,7 @@ namespace com.pelvitia.mc.s1.cl
                     }
 
                     //--画面表示
-                    DialogResult res = form0c.ShowDialog();
+                    DialogResult res = cert_ctrl.ShowDialog();
                     //--処理結果確認
                     if (res != DialogResult.OK)
                     {
@@ -1306,7 +1302,7 @@ namespace com.pelvitia.mc.s1.cl
                         {
                             S1CLCMLog.trace(className_, methodName, 0, "証明書管理画面制御 内部エラー");
 
-                            errorCode = form0c.ErrorCode;
+                            errorCode = cert_ctrl.ErrorCode;
                             errorMessage = (string)setting[errorCode];
 
                             writeErrorInfoFile(clparam.ErrorInfoFile, 0x302, errorCode, errorMessage);
@@ -1318,13 +1314,13 @@ namespace com.pelvitia.mc.s1.cl
                     // When the certificate form returns signed bytes, they replace the whole
                     // document in place. The file saved below is therefore the signed version, not
                     // the unsigned one.
-                    if (form0c.sign != null)
+                    if (cert_ctrl.sign != null)
                     {
                         S1CLCMLog.trace(className_, methodName, 0, "署名付きデータ置換");
                         MemoryStream ms = null;
                         try
                         {
-                            ms = new MemoryStream(form0c.sign);
+                            ms = new MemoryStream(cert_ctrl.sign);
                             // Loading into the existing XmlDocument discards its earlier content.
                             // If loading fails, the run ends with 0x303 and nothing is sent.
                             app_doc.Load(ms);
@@ -1356,8 +1352,8 @@ namespace com.pelvitia.mc.s1.cl
 
                 S1CLCMLog.trace(className_, methodName, 0, "申請データ一時保存");
                 app_file_path = Path.Combine(tmp_folder, TMP_APPLICATION_DOCUMENT_FILE);
-                String encoding = "<?xml version=\"1.0\" encoding=\"UTF-8\" ?>";
-                String xml_data = encoding + app_doc.OuterXml;
+                String xml_declaration = "<?xml version=\"1.0\" encoding=\"UTF-8\" ?>";
+                String xml_data = xml_declaration + app_doc.OuterXml;
                 // The declaration is added by hand because OuterXml carries none. The bytes are
                 // written as UTF-8 without a BOM so that they match the declared encoding.
                 File.WriteAllBytes(app_file_path, System.Text.Encoding.UTF8.GetBytes(xml_data));
@@ -1377,10 +1373,10 @@ namespace com.pelvitia.mc.s1.cl
                     send.SessionID = in_SessionID;
                     send.CookieCollection = cookie;
 
-                    // cls.Files is used even for kind "04". getAttachFileList has already
-                    // succeeded by this point, so cls is not null here.
+                    // attach_file_list.Files is used even for kind "04". getAttachFileList has already
+                    // succeeded by this point, so attach_file_list is not null here.
                     send_res = send.request(app_file_path,
-                        shinseishoin_file, cls.Files, letter_file_path);
+                        shinseishoin_file, attach_file_list.Files, letter_file_path);
 
                     // Each request may hand back an updated cookie set. A null result keeps the
                     // previous cookies rather than dropping them.
@@ -1703,7 +1699,7 @@ namespace com.pelvitia.mc.s1.cl
                     // The encrypted receive-result file is written inside this try block. Any
                     // failure there is rethrown as S1CLOCException by writeReceiveResultFile, and
                     // that ends the run with 0x501.
-                    writeReceiveResultFile(secret_key, login_result_path, confirm_res.ResponseDoc);
+                    writeReceiveResultFile(secret_key, receive_result_path, confirm_res.ResponseDoc);
                 }
                 catch (S1CLOAException e)
                 {
@@ -1910,12 +1906,9 @@ namespace com.pelvitia.mc.s1.cl
                 writeErrorInfoFile(clparam.ErrorInfoFile, resultCode);
 
                 S1CLCMLog.trace(className_, methodName, 0, "処理終了画面制御の呼び出し");
-                String message2 = null;
-                message2 = setting.Exit_Msg;
-
                 if (!IsSilentMode)
                 {
-                    MessageBox.Show("URL　" + selected_url + "\n\n" + message2,
+                    MessageBox.Show("URL　" + selected_url + "\n\n" + setting.Exit_Msg,
                         setting.MainCtrl_Title, MessageBoxButtons.OK, MessageBoxIcon.Information);
                 }
 
@@ -1932,7 +1925,7 @@ namespace com.pelvitia.mc.s1.cl
                 if (e.GetType().Equals(typeof(S1CLOCException)))
                 {
                     errorCode = ((S1CLOCException)e).Code;
-                    errorMessage = ((S1CLOCException)e).Message;
+                    errorMessage = e.Message;
                     S1CLCMLog.error(className_, methodName, 28, errorCode, errorMessage);
                     DispErrorMsg(selected_url, errorCode, errorMessage);
                 }

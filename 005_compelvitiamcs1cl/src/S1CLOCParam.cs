@@ -353,7 +353,6 @@ namespace com.pelvitia.mc.s1.cl
                 // 秘密鍵の復元
                 S1CLOASecretKey commonKey = getSecretKey();
 
-                string tempDir = tempDir_;
                 //添付ファイル一覧ファイルを復号化する
                 byte[] attechFileList = null;
                 try
@@ -389,7 +388,7 @@ namespace com.pelvitia.mc.s1.cl
                                         (string)parameters_[
                                             KEY_ENCRYPTED_ATTACHFILE_LIST_FILENAME]
                                     ).Name.Replace(".enc", "");
-                string tmpFilePath = Path.Combine(tempDir, fileName);
+                string tmpFilePath = Path.Combine(tempDir_, fileName);
                 // WriteAllBytes replaces any file of the same name already in the temp folder.
                 System.IO.File.WriteAllBytes(tmpFilePath, attechFileList);
 
@@ -472,7 +471,6 @@ namespace com.pelvitia.mc.s1.cl
                     }
                 }
 
-                string tempDir = tempDir_;
 
                 // The output is placed in tempDir_ under the input name minus ".enc". Two inputs
                 // with the same base name would overwrite each other.
@@ -481,7 +479,7 @@ namespace com.pelvitia.mc.s1.cl
                                      KEY_ENCRYPTED_OFFICE_APPLICATION_FILENAME
                                   ]
                                  ).Name.Replace(".enc", "");
-                retApplicationFile = Path.Combine(tempDir, fileName);
+                retApplicationFile = Path.Combine(tempDir_, fileName);
                 System.IO.File.WriteAllBytes(retApplicationFile, applicationFile);
 
             }
@@ -559,13 +557,12 @@ namespace com.pelvitia.mc.s1.cl
                     }
                 }
 
-                string tempDir = tempDir_;
 
                 string fileName = new FileInfo(
                                     (string)parameters_[
                                         KEY_ENCRYPTED_STRUCTURE_XML_FILENAME]
                                    ).Name.Replace(".enc", "");
-                retXMLFile = Path.Combine(tempDir, fileName);
+                retXMLFile = Path.Combine(tempDir_, fileName);
                 System.IO.File.WriteAllBytes(retXMLFile, XMLFile);
             }
             catch (S1CLOCException exce)
@@ -646,13 +643,12 @@ namespace com.pelvitia.mc.s1.cl
                     }
                 }
 
-                string tempDir = tempDir_;
 
                 string fileName = new FileInfo(
                                 (string)parameters_[
                                   KEY_ENCRYPTED_LETTER_OF_PROXY_FILENAME]
                                 ).Name.Replace(".enc", "");
-                retProxyFile = Path.Combine(tempDir, fileName);
+                retProxyFile = Path.Combine(tempDir_, fileName);
                 System.IO.File.WriteAllBytes(retProxyFile, LetterOfProxyFile);
 
             }
@@ -1369,9 +1365,9 @@ namespace com.pelvitia.mc.s1.cl
             }
 
             // ファイルパスに、禁止文字が無いかをチェック
-            bool path = S1CLOCMainCtrl.checkPathName(filePath_);
+            bool isValidPath = S1CLOCMainCtrl.checkPathName(filePath_);
 
-            if (!path)
+            if (!isValidPath)
             {
                 // 禁止文字が含まれる場合
                 String errorCode = "S1CLM0030E";

@@ -62,8 +62,8 @@ namespace com.pelvitia.mc.s1.cl {
             // Setting updates both the text box and the field, so the getter returns the preset
             // value even if OK is never pressed.
             set {
-                txbUserID_.Text = (string)value;
-                userid_ = (string)value;
+                txbUserID_.Text = value;
+                userid_ = value;
             }
         } // UserID
 
@@ -73,8 +73,8 @@ namespace com.pelvitia.mc.s1.cl {
         public string Password {
             get { return passwd_; }
             set {
-                txbPass_.Text = (string)value;
-                passwd_ = (string)value;
+                txbPass_.Text = value;
+                passwd_ = value;
             }
         }  // Password
 
@@ -102,7 +102,7 @@ namespace com.pelvitia.mc.s1.cl {
             // "p1 に接続".
             set {
                 // ウィンドウのタイトル設定 
-                this.Text = String.Format(WINDOW_TITLE, (string)value);
+                this.Text = String.Format(WINDOW_TITLE, value);
             }
         } // ProxyServerUrl
 
