@@ -9,7 +9,7 @@ namespace com.pelvitia.mc.s1.cl
     {
         /// <summary>起動パラメタに不正な引数が含まれていた (戻り値 5)</summary>
         public const String MSG_CODE_PARAM_SETTING_ERROR = "S1CLM3025E";
-        /// <summary>app.conf のフォルダ名の設定が不正</summary>
+        /// <summary>app.config のフォルダ名の設定が不正</summary>
         public const String MSG_CODE_KCPS_READ_APP_CONF_ERROR = "S1CLM3901E";
         /// <summary>暗号化通知書類ファイルを読み込めない</summary>
         public const String MSG_KCPS_FILE_ERROR = "S1CLM3001E";
@@ -22,9 +22,9 @@ namespace com.pelvitia.mc.s1.cl
         /// <summary>証明書が正しくない (戻り値 34)</summary>
         public const String MSG_CODE_KCPS_INVALID_CERT = "S1CLM3005E";
         /// <summary>予期しないエラー (戻り値 -1)</summary>
-        public const String MSG_CODE_KCPS_UNKNOWN_EROOR = "S1CLM3992E";
+        public const String MSG_CODE_KCPS_UNKNOWN_ERROR = "S1CLM3992E";
         /// <summary>解凍先フォルダを作成できない</summary>
-        public const String MSG_CODE_FORDER_CREATE_ERROR = "S1CLM3006E";
+        public const String MSG_CODE_FOLDER_CREATE_ERROR = "S1CLM3006E";
         /// <summary>解凍先フォルダが選ばれなかった</summary>
         public const String MSG_CODE_NOTCHOSEN_URA_FLDR = "S1CLM3013W";
         /// <summary>復号したデータを一時ファイルに書けない</summary>

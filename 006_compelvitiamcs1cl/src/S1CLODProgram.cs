@@ -25,11 +25,11 @@ namespace com.pelvitia.mc.s1.cl {
             Application.EnableVisualStyles();
 
             String methodName = System.Reflection.MethodBase.GetCurrentMethod().Name;
-            bool exitS13Flg = false;
+            bool cleanUpOnExit = false;
             String logFilePath = null;      // ログファイルパス。Zipしたものを保存する。
             String zipFilePath = null;      // 暗号化ファイルの解凍先フォルダに作るzipファイル
-            String appnameFolder = null;    // app.confアクセス用ディレクトリ
-            bool isReadAppConfErr = false;  // app.confフォルダ取得エラー
+            String appnameFolder = null;    // app.configアクセス用ディレクトリ
+            bool isReadAppConfErr = false;  // app.configフォルダ取得エラー
 
             // ---------- 初期化 ----------
 
@@ -188,17 +188,17 @@ namespace com.pelvitia.mc.s1.cl {
                     // 暗号化済ファイルパスが指定されている場合、直ちに処理
                     if (!String.IsNullOrEmpty(paramFile)) {
                         try {
-                            // The app.conf folder error is reported only once there is work to do,
+                            // The app.config folder error is reported only once there is work to do,
                             // so the result file and message can use the parsed parameters.
                             if (isReadAppConfErr) {
-                                {// app.confの読み込みエラー
+                                {// app.configの読み込みエラー
                                     String code = S1CLODConstParams.MSG_CODE_KCPS_READ_APP_CONF_ERROR;
                                     String msg = (String)Settings.Default[code];
                                     S1CLCMLog.error(className, methodName, 2, code, msg);
-                                    const int exitcode = -1;
-                                    writeErrorInfoFile(param.ErrorInfoFilePath, exitcode, code, msg);
+                                    const int ec = -1;
+                                    writeErrorInfoFile(param.ErrorInfoFilePath, ec, code, msg);
                                     DispErrorMsg(code, msg);
-                                    exitCode = exitcode;
+                                    exitCode = ec;
                                     break;
                                 }
                             }
@@ -223,14 +223,14 @@ namespace com.pelvitia.mc.s1.cl {
                     try {
                         dicParam = param.GetParameters();
                         if (isReadAppConfErr) {
-                            {// app.confの読み込みエラー
+                            {// app.configの読み込みエラー
                                 String code = S1CLODConstParams.MSG_CODE_KCPS_READ_APP_CONF_ERROR;
                                 String msg = (String)Settings.Default[code];
                                 S1CLCMLog.error(className, methodName, 2, code, msg);
-                                const int exitcode = -1;
-                                writeErrorInfoFile(param.ErrorInfoFilePath, exitcode, code, msg);
+                                const int ec = -1;
+                                writeErrorInfoFile(param.ErrorInfoFilePath, ec, code, msg);
                                 DispErrorMsg(code, msg);
-                                exitCode = exitcode;
+                                exitCode = ec;
                                 break;
                             }
                         }
@@ -252,24 +252,24 @@ namespace com.pelvitia.mc.s1.cl {
                             S1CLCMLog.trace(className, methodName, 0, "暗号化通知書ファイル名が未設定です。");
 
                             // ファイルが指定されていない場合は、ファイル選択ダイアログを表示
-                            OpenFileDialog exploler = new OpenFileDialog();
-                            exploler.Filter = "KCPS File (*.kcps)|*.kcps";	//[拡張子.kcps]のみ開く
-                            if (exploler.ShowDialog() == DialogResult.Cancel) {
-                                exitS13Flg = true;
+                            OpenFileDialog openFileDialog = new OpenFileDialog();
+                            openFileDialog.Filter = "KCPS File (*.kcps)|*.kcps";	//[拡張子.kcps]のみ開く
+                            if (openFileDialog.ShowDialog() == DialogResult.Cancel) {
+                                cleanUpOnExit = true;
                                 // The cancel exit codes: 257 for no file chosen, 258 for no output
                                 // folder chosen, 259 for a cancelled proxy login. They are written
                                 // without an error ID or message.
-                                const int exitcode = 257;
-                                writeErrorInfoFile(param.ErrorInfoFilePath, exitcode);
+                                const int ec = 257;
+                                writeErrorInfoFile(param.ErrorInfoFilePath, ec);
                                 String code = S1CLODConstParams.MSG_CODE_NOTCHOSE_ENCRYPT_NOTIFY_PATH;
                                 String msg = (String)Settings.Default[code];
                                 S1CLCMLog.warn(className, methodName, 4, code, msg);
                                 DispWarningMsgOk(code, msg);
-                                exitCode = exitcode;
+                                exitCode = ec;
                                 break;
                             } else {
                                 //[選択した]ファイル名
-                                paramFile = exploler.FileName;
+                                paramFile = openFileDialog.FileName;
                                 S1CLCMLog.trace(className, methodName, 0, "選択したファイル：" + paramFile);
                             }
                         }
@@ -279,14 +279,14 @@ namespace com.pelvitia.mc.s1.cl {
                             // apply only when dicParam holds server parameters.
                             goto CONTINUE_PROC;
                         } catch (Exception e) {
-                            int exitcode = 4;
+                            int ec = 4;
                             String code = S1CLODConstParams.MSG_KCPS_FILE_ERROR;
                             String msg = (String)Settings.Default[code];
                             S1CLCMLog.error(className, methodName, 5, code, msg);
                             S1CLCMLog.error(className, methodName, 5, code, e.ToString());
-                            writeErrorInfoFile(param.ErrorInfoFilePath, exitcode, code, msg);
+                            writeErrorInfoFile(param.ErrorInfoFilePath, ec, code, msg);
                             DispErrorMsg(code, msg);
-                            exitCode = exitcode;
+                            exitCode = ec;
                             break;
                         }
                     }
@@ -317,7 +317,7 @@ namespace com.pelvitia.mc.s1.cl {
                                                             "\r\nPOSTPARAM=" + postparam);
 
                     // プロキシ情報取得
-                    WebProxy WP = null;
+                    WebProxy proxy = null;
                     // The server URL is built from two fragments joined in this order.
                     String queryUrl = S1CLODUrlFragment1.GetUrlFragment() + S1CLODUrlFragment2.GetUrlFragment();
                     try {
@@ -331,7 +331,7 @@ namespace com.pelvitia.mc.s1.cl {
                             // at all. A proxy login is pointless then, so the flag is dropped as
                             // well.
                             WebRequest.DefaultWebProxy = null;
-                            WP = null;
+                            proxy = null;
 
                             //Proxy認証フラグがTrueの場合はFalseを設定する
                             if(proxyAuthUse) {
@@ -341,7 +341,7 @@ namespace com.pelvitia.mc.s1.cl {
                             }
                         } else {
                             S1CLCMLog.trace(className, methodName, 0, "Proxyを使用します。");
-                            WP = new WebProxy(proxyUri);
+                            proxy = new WebProxy(proxyUri);
                         }
                     } catch (Exception e) {
                         int ec = 7;
@@ -359,7 +359,7 @@ namespace com.pelvitia.mc.s1.cl {
                     if (proxyAuthUse) {
                         try {
                             // ProxyサーバURLを取得
-                            String proxyServerUrl = WP.Address.Host;
+                            String proxyServerUrl = proxy.Address.Host;
 
                             S1CLODProxyAuthCtrl proxyAuthCtrl = new S1CLODProxyAuthCtrl();
                             proxyAuthCtrl.ProxyServerUrl = proxyServerUrl;
@@ -375,8 +375,7 @@ namespace com.pelvitia.mc.s1.cl {
                                 String password = proxyAuthCtrl.Password;
 
                                 // 認証情報を設定
-                                NetworkCredential nc = new NetworkCredential(userID, password);
-                                WP.Credentials = nc;
+                                proxy.Credentials = new NetworkCredential(userID, password);
 
                                 S1CLCMLog.trace(className, methodName, 0, 
                                     "Proxy認証画面で[認証]ボタンをクリック。");
@@ -402,7 +401,7 @@ namespace com.pelvitia.mc.s1.cl {
                         }
                     }
                         
-                    odProc.Proxy = WP;
+                    odProc.Proxy = proxy;
                     try {
                         // Cleared first so a failed download can never leave earlier bytes to be
                         // decrypted.
@@ -452,7 +451,7 @@ namespace com.pelvitia.mc.s1.cl {
                         // the unknown-error code gives -1, anything else stays 33.
                         if (ex.Code.Equals(S1CLODConstParams.MSG_CODE_KCPS_INVALID_CERT)) {
                             ec = 34;
-                        } else if (ex.Code.Equals(S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_EROOR)) {
+                        } else if (ex.Code.Equals(S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_ERROR)) {
                             ec = -1;
                         }
                         String ecd = ex.Code;
@@ -482,7 +481,7 @@ namespace com.pelvitia.mc.s1.cl {
                                 isDecryptFileFolderOK = true;
                                 expandDir = declaredExpandDir;
                             } catch (Exception e) {
-                                String code = S1CLODConstParams.MSG_CODE_FORDER_CREATE_ERROR;
+                                String code = S1CLODConstParams.MSG_CODE_FOLDER_CREATE_ERROR;
                                 String msg = (String)Settings.Default[code];
                                 S1CLCMLog.error(className, methodName, 12, code, msg);
                                 S1CLCMLog.error(className, methodName, 12, code, e.ToString());
@@ -504,7 +503,7 @@ namespace com.pelvitia.mc.s1.cl {
                             fd.SelectedPath = lastPath;
                         fd.Description = Settings.Default.FolderBrowserDescription;
                         if (fd.ShowDialog() == DialogResult.Cancel) {
-                            exitS13Flg = true;
+                            cleanUpOnExit = true;
 
                             int ec = 258;
                             String code = S1CLODConstParams.MSG_CODE_NOTCHOSEN_URA_FLDR;
@@ -545,13 +544,13 @@ namespace com.pelvitia.mc.s1.cl {
                         // A count above zero is success. Zero extracted entries is treated as a
                         // zip error with exit code 49.
                         if (zipProc.ExtractZip(zipFilePath, expandDir) > 0) {
-                            String url = (String)Settings.Default[S1CLODConstParams.MSG_CODE_KCPS_FINISHED];
-                            DispInfoMsg(url, null);
+                            String msg = (String)Settings.Default[S1CLODConstParams.MSG_CODE_KCPS_FINISHED];
+                            DispInfoMsg(msg, null);
                             S1CLCMLog.info(className, methodName, 0,
-                                "コード：" + S1CLODConstParams.MSG_CODE_KCPS_FINISHED + "\r\n"+ url);
-                            // Success also sets exitS13Flg, so the temp zip and possibly the log
+                                "コード：" + S1CLODConstParams.MSG_CODE_KCPS_FINISHED + "\r\n"+ msg);
+                            // Success also sets cleanUpOnExit, so the temp zip and possibly the log
                             // are removed in finally.
-                            exitS13Flg = true;
+                            cleanUpOnExit = true;
                         } else {
                             int ec = 49;
                             String ecd = S1CLODConstParams.MSG_CODE_KCPS_FINISHED_WITH_ZIP_ERROR;
@@ -581,7 +580,7 @@ namespace com.pelvitia.mc.s1.cl {
                 } catch (Exception e) {
                     // 予期せぬエラー発生
                     int ec = -1;
-                    String ecd = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_EROOR;
+                    String ecd = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_ERROR;
                     String ermsg = (String)Settings.Default[ecd];
                     S1CLCMLog.error(className, methodName, 17, ecd, ermsg);
                     S1CLCMLog.error(className, methodName, 17, ecd, e.ToString());
@@ -600,7 +599,7 @@ namespace com.pelvitia.mc.s1.cl {
                         try {
                             if (!string.IsNullOrEmpty(pf)) { File.Delete(pf); }
                         } catch (Exception e) {
-                            String ecd = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_EROOR;
+                            String ecd = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_ERROR;
                             String ermsg = (String)Settings.Default[ecd];
                             S1CLCMLog.error(className, methodName, 18, ecd, ermsg);
                             S1CLCMLog.error(className, methodName, 18, ecd, e.Message);
@@ -609,9 +608,9 @@ namespace com.pelvitia.mc.s1.cl {
                     }
 
                     S1CLCMLog.trace(className, methodName, 0, "EXIT\r\n");
-                    // exitS13Flg is set only on the cancel paths and on successful extraction.
+                    // cleanUpOnExit is set only on the cancel paths and on successful extraction.
                     // Every other failure keeps the temp zip and the log for diagnosis.
-                    if (exitS13Flg) {
+                    if (cleanUpOnExit) {
                         try {
                             if (!String.IsNullOrEmpty(zipFilePath)) { File.Delete(zipFilePath); }
                         } catch (Exception) {
@@ -627,7 +626,7 @@ namespace com.pelvitia.mc.s1.cl {
                                         File.Delete(logFilePath);
                                     } 
                                 } catch (Exception) {
-                                    // app.conf読めなかった時もログファイルを削除する
+                                    // app.config読めなかった時もログファイルを削除する
                                     File.Delete(logFilePath);
                                 }
                             }
@@ -661,8 +660,8 @@ namespace com.pelvitia.mc.s1.cl {
                 S1CLOASign signTool = new S1CLOASign();
                 StringCollection messages = new StringCollection();
                 S1CLOACertList certs = signTool.getCertListValidityAll(messages);
-                int jj = certs.Count;
-                if (jj == 0) {
+                int certCount = certs.Count;
+                if (certCount == 0) {
                     String code = S1CLODConstParams.MSG_CODE_KCPS_NOT_FOUND_CERT;
                     String msg = (String)Settings.Default[code];
                     S1CLCMLog.error(className, methodName, 1, code, msg);
@@ -706,7 +705,7 @@ namespace com.pelvitia.mc.s1.cl {
                     StringComparer comparer = StringComparer.OrdinalIgnoreCase;
                     Array.Sort(term1Parts, comparer);
 
-                    for (int i = 0; i < jj; i++) {
+                    for (int i = 0; i < certCount; i++) {
                         S1CLOACert cert = certs[i];
                         String term2Name = cert.Issuer;
                         String term2SerialNumber = cert.SerialNumber;
@@ -754,13 +753,13 @@ namespace com.pelvitia.mc.s1.cl {
             } catch (S1CLODException) {
                 throw;
             } catch (S1CLOAException e) {
-                String code = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_EROOR;
+                String code = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_ERROR;
                 String msg = (String)Settings.Default[code];
                 S1CLCMLog.error(className, methodName, 3, code, msg);
                 S1CLCMLog.error(className, methodName, 3, code, e.ToString());
                 throw new S1CLODException(code, msg);
             } catch (Exception e) {
-                String code = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_EROOR;
+                String code = S1CLODConstParams.MSG_CODE_KCPS_UNKNOWN_ERROR;
                 String msg = (String)Settings.Default[code];
                 S1CLCMLog.error(className, methodName, 4, code, msg);
                 S1CLCMLog.error(className, methodName, 4, code, e.ToString());
@@ -949,7 +948,7 @@ namespace com.pelvitia.mc.s1.cl {
                 exUrl = "URL　" + url + "\n\n";
             }
             if (!param.IsSilentMode) {
-                DialogResult showDialogResult = MessageBox.Show(exUrl + warn, Settings.Default.MsgCaption,
+                MessageBox.Show(exUrl + warn, Settings.Default.MsgCaption,
                                                                   MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
         }
@@ -966,7 +965,7 @@ namespace com.pelvitia.mc.s1.cl {
                 exUrl = "URL　" + url + "\n\n";
             }
             if (!param.IsSilentMode) {
-                DialogResult showDialogResult = MessageBox.Show(exUrl + msg, Settings.Default.MsgCaption,
+                MessageBox.Show(exUrl + msg, Settings.Default.MsgCaption,
                                                                   MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
         }
