@@ -94,7 +94,7 @@ namespace ClaimsServer
                     case "doMSShinseiCheck": Check(reply, details); break;
                     case "doMSShinseiAuth": Login(); break;
                     case "doMSShinseiSend": Send(files, details); break;
-                    case "doMSShinseiTsuushinran": LoggedIn(); session.Tsuushinran = Optional("tsuushinran"); break;
+                    case "doMSShinseiTsuushinran": RequireLogin(); session.Tsuushinran = Optional("tsuushinran"); break;
                     case "doMSShinseiKakunin": Submit(reply, details); break;
                     case "doMSShinseiToutatsu": Arrival(reply, details); break;
                     case "doMSShinseiShuuryou": session.Ended = true; break;
@@ -168,7 +168,7 @@ namespace ClaimsServer
         // 申請データ送信: the signed claim document, the attachments it signs and, for kind 02, the letter of proxy.
         private void Send(Dictionary<string, (string Name, byte[] Data)> files, XElement details)
         {
-            LoggedIn();
+            RequireLogin();
             if (files == null || !files.ContainsKey("shinseishoXML"))
             {
                 throw new Refusal("", "S1SVM0002E", "shinseishoXMLが設定されていません。");
@@ -197,7 +197,7 @@ namespace ClaimsServer
         // 送信確認: records the sent claim with a new arrival number (state 5C01 到達) and answers the send page.
         private void Submit(XElement reply, XElement details)
         {
-            LoggedIn();
+            RequireLogin();
             if (session.Files == null)
             {
                 throw new Refusal("", "S1SVM0010E", "送信された申請データがありません。");
@@ -228,7 +228,7 @@ namespace ClaimsServer
         // 到達確認: the arrival page of the submitted claim.
         private void Arrival(XElement reply, XElement details)
         {
-            LoggedIn();
+            RequireLogin();
             if (session.Number == null)
             {
                 throw new Refusal("", "S1SVM0010E", "送信された申請データがありません。");
@@ -319,7 +319,7 @@ namespace ClaimsServer
             return document.SelectSingleNode("/構成管理情報/申請書/申請書情報/キー情報/" + name)?.InnerText ?? "";
         }
 
-        private void LoggedIn()
+        private void RequireLogin()
         {
             if (session.User == null)
             {
