@@ -39,7 +39,7 @@ Friend Class CsvUtil
 
         Catch ex As System.IO.FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, _
-                                         New String() {Dir(astrReadPath), astrReadPath}), ex)
+                                         New String() {Path.GetFileName(astrReadPath), astrReadPath}), ex)
 
         Catch ex As Exception
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, _
@@ -164,7 +164,7 @@ Friend Class CsvUtil
 
         Catch ex As System.IO.FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, _
-                                         New String() {Dir(astrReadPath), astrReadPath}), ex)
+                                         New String() {Path.GetFileName(astrReadPath), astrReadPath}), ex)
 
         Catch ex As Exception
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, _
@@ -230,6 +230,8 @@ Friend Class CsvUtil
                     sw.Write(vbCrLf)
 
                 Next
+
+                sw.Flush()
 
             Finally
                 Try
