@@ -19,6 +19,7 @@ Namespace LogicClass
             ' The result is created before the Try so that every path, including an early
             ' validation return or a caught exception, returns this same instance.
             Dim fukugoDataResult As New TorneLix.DensoSeikyuAPILibrary.ResultClass.FukugoResult
+            Dim strTempPathForDec As String = Nothing
 
             Try
                 'バリデーションチェック
@@ -32,7 +33,7 @@ Namespace LogicClass
                 Dim systemTime As String = Now.ToString("yyyyMMddHHmmss") & Now.Millisecond.ToString
 
                 '一時フォルダを作成する(文字列はhtmlファイル生成用一意文字列から作成)
-                Dim strTempPathForDec As String = CreateTemporarilyDirectory(systemTime)
+                strTempPathForDec = CreateTemporarilyDirectory(systemTime)
 
                 '暗号化した復号化通知書類を保存＆起動パラメタを出力する
                 Dim strEncFilePath As String = SaveDecodeFile(strTempPathForDec, systemTime, fukugoFile)
@@ -55,6 +56,13 @@ Namespace LogicClass
                 fukugoDataResult.result = [Enum].Result.Error
                 fukugoDataResult.messageId = MessageID.S1DSM0001E.ToString
                 fukugoDataResult.message = ErrorUtil.CallOutput(ex)
+                ' 一時フォルダが残っていれば削除する
+                If strTempPathForDec IsNot Nothing AndAlso Directory.Exists(strTempPathForDec) Then
+                    Try
+                        FileUtil.DeleteFolder(strTempPathForDec, "復号一時フォルダ")
+                    Catch
+                    End Try
+                End If
             Finally
                 ' Silent mode is turned off on every exit, whether success, validation failure or
                 ' exception. GetDecodeToolArg reads the flag before this point.
@@ -207,16 +215,17 @@ Namespace LogicClass
         ''' <returns>実行結果</returns>
         Private Shared Function ExeDecodeTool(ByVal strParamPath As String) As Integer
             Try
-                Dim proc As New Process
-                ' Any failure in this block becomes this one DataAccessException with the registry
-                ' message. That includes Start and WaitForExit, not only the registry read.
-                proc.StartInfo.FileName = RegistryUtil.GetValue("SOFTWARE\kaigo\eSeikyuClient\S1CLOfficeDCPS", "Path")
-                proc.StartInfo.Arguments = GetDecodeToolArg(strParamPath)
-                proc.Start()
-                ' WaitForExit blocks the calling thread without a timeout until the tool exits.
-                ' ExitCode is read only after that.
-                proc.WaitForExit()
-                Return proc.ExitCode
+                Using proc As New Process
+                    ' Any failure in this block becomes this one DataAccessException with the registry
+                    ' message. That includes Start and WaitForExit, not only the registry read.
+                    proc.StartInfo.FileName = RegistryUtil.GetValue("SOFTWARE\kaigo\eSeikyuClient\S1CLOfficeDCPS", "Path")
+                    proc.StartInfo.Arguments = GetDecodeToolArg(strParamPath)
+                    proc.Start()
+                    ' WaitForExit blocks the calling thread without a timeout until the tool exits.
+                    ' ExitCode is read only after that.
+                    proc.WaitForExit()
+                    Return proc.ExitCode
+                End Using
             Catch ex As Exception
                 Throw New DataAccessException("レジストリ値の取得エラー", False)
             End Try
