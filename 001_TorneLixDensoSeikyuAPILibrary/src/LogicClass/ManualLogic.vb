@@ -306,7 +306,7 @@ Namespace LogicClass
 
                 '切り出し対象文字列の位置設定
                 Dim withoutManualIdLen As Integer = manualId.Length + 1
-                Dim withoutKoshinNichijiLen As Integer = koshinNichiji.Length + 1
+                Dim withoutKoshinNichijiLen As Integer = If(String.IsNullOrEmpty(koshinNichiji), 0, koshinNichiji.Length + 1)
                 Dim manualSize As Integer = fileListNoKakuchoshi.Length - withoutManualIdLen - withoutKoshinNichijiLen
 
                 ' ファイル名
@@ -314,7 +314,9 @@ Namespace LogicClass
                 ' ファイル
                 manualInfo.file = New MemoryStream(FileUtil.ReadBinaryFile(fileList(0), "情報"))
                 ' 更新日時
-                manualInfo.updateDate = DateTime.ParseExact(koshinNichiji, "yyyyMMddHHmmss", Nothing)
+                If Not String.IsNullOrEmpty(koshinNichiji) Then
+                    manualInfo.updateDate = DateTime.ParseExact(koshinNichiji, "yyyyMMddHHmmss", Nothing)
+                End If
 
                 resultClass.manualInfo = manualInfo
             End If
