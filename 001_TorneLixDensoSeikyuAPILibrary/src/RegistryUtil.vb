@@ -21,7 +21,7 @@ Friend NotInheritable Class RegistryUtil
         Dim regkey As RegistryKey = Nothing
         Try
             regkey = Registry.LocalMachine.OpenSubKey(astrKey)
-            strRet = CStr(regkey.GetValue(strValueName))
+            If regkey IsNot Nothing Then strRet = CStr(regkey.GetValue(strValueName))
         Catch ex As Exception
             Throw ex
         Finally
