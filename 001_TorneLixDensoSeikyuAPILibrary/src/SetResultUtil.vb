@@ -507,13 +507,15 @@ Friend Class SetResultUtil
             ' new-marker ageing are skipped.
             If rowUpdateCount >= 1 Then
                 '取得できた場合
+                Dim userCodeOneDeleted As Boolean = False
                 For Each oshiraseServer As OshiraseJohoIchiranDataSet.OshiraseJouhouRow In oshirase
                     ' Rows from a server notice with user code "1" are stored with
-                    ' KoshinUserCode "1". Every such local row is deleted here. Select does
-                    ' not return deleted rows, so the lookup below then finds no match and the
-                    ' server row is added as a new row.
-                    If oshiraseServer.IsShiteiUserCodeNull = False AndAlso oshiraseServer.ShiteiUserCode = "1" Then
+                    ' KoshinUserCode "1". Every such stored row is deleted once, at the first
+                    ' such server notice. Select does not return deleted rows, so the lookup
+                    ' below then finds no match and the server row is added as a new row.
+                    If oshiraseServer.IsShiteiUserCodeNull = False AndAlso oshiraseServer.ShiteiUserCode = "1" AndAlso Not userCodeOneDeleted Then
                         DeleteTsuchibunshoMishutokuOshirase(transactionDataSet.OshiraseJoho, oshiraseServer, loginUserId)
+                        userCodeOneDeleted = True
                     End If
                     '更新するか判定したいお知らせ番号にマッチするか確認
                     Dim checkSql = transactionDataSet.OshiraseJoho.OshiraseNoColumn.ColumnName & " = '" & oshiraseServer.OshiraseBangou & "'"

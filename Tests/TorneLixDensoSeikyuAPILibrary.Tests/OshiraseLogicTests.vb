@@ -62,6 +62,20 @@ Public Class OshiraseLogicTests
     End Sub
 
     <Fact>
+    Public Sub NoticesWithUserCodeOneAreAllKeptWhenFetchedAgain()
+        ' ユーザコード"1"のお知らせは取得のたびに入れ替わる。2件とも残ること
+        server.Seed("oshirase",
+                    Notice("0000000000000004", Office, "未取得の通知文書があります", "20240401090000").Append("1").ToArray(),
+                    Notice("0000000000000005", Office, "未取得の通知文書があります", "20240401090000").Append("1").ToArray())
+        OshiraseLogic.GetOshiraseJohoIchiran(Nothing, Nothing, UserId)
+        SilentModeManager.EnableSilentMode("pass1")
+        Dim again = OshiraseLogic.GetOshiraseJohoIchiran(Nothing, Nothing, UserId)
+
+        Assert.Equal(ApiResult.Success, again.result)
+        Assert.Equal({"0000000000000004", "0000000000000005"}, Numbers(again))
+    End Sub
+
+    <Fact>
     Public Sub ReadMarkOfTwoNoticesReachesTheServerAndTheStore()
         OshiraseLogic.GetOshiraseJohoIchiran(Nothing, Nothing, UserId)
         SilentModeManager.EnableSilentMode("pass1")

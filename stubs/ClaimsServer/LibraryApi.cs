@@ -269,7 +269,7 @@ namespace ClaimsServer
                 {
                     values.Add(i < names.Length ? new FileInfo(records.PathOf("oshirase", notice["oshiraseBangou"], names[i])).Length.ToString() : "0");
                 }
-                values.Add("0");
+                values.Add(notice["shiteiUserCode"].Length == 0 ? "0" : notice["shiteiUserCode"]);
                 values.Add(notice["jigyoushoNo"]);
                 table.Rows.Add(values.ToArray());
             }

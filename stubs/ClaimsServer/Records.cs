@@ -28,10 +28,11 @@ namespace ClaimsServer
             // fileName: the document's file in tsuuchi/. juryouKakuninJoutaiCode "0" not yet received, "1" received.
             { "tsuuchi", new[] { "tsuuchiBunshoBangou", "jigyoushoBangou", "shoriTaishouNengetsu", "shoruiMei",
                 "dataTypeMei", "shokuinHakkouNichiji", "fileName", "juryouKakuninJoutaiCode", "juryouKakuninNichiji" } },
-            // jigyoushoNo empty = for every user; tenpuFileMei: up to five names, "|"-separated, files in oshirase/<oshiraseBangou>/.
+            // jigyoushoNo empty = for every user; tenpuFileMei: up to five names, "|"-separated, files in oshirase/<oshiraseBangou>/;
+            // shiteiUserCode "1" = a notice that the library replaces as a whole on each fetch, empty = "0".
             { "oshirase", new[] { "oshiraseBangou", "jigyoushoNo", "title", "naiyou", "teijiKaishibi", "teijiShuuryoubi",
                 "hyoujiYouShiteiNichiji", "shiteiNichiji", "categoryCode", "categoryMei", "subCategoryMei",
-                "shinchakuJouhouFlag", "sagyouIraiFlag", "shikibetsuKubun", "tenpuFileMei" } },
+                "shinchakuJouhouFlag", "sagyouIraiFlag", "shikibetsuKubun", "tenpuFileMei", "shiteiUserCode" } },
             // Written when a user marks a notice read, with the notice's display time then.
             { "kidoku", new[] { "userId", "oshiraseBangou", "hyoujiYouShiteiNichiji" } },
         };
