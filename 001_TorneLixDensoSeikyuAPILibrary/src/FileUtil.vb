@@ -224,7 +224,7 @@ Friend Class FileUtil
             End If
         Catch ex As FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E,
-                                                               Dir(astrFilePath, FileAttribute.Normal),
+                                                               Path.GetFileName(astrFilePath),
                                                                astrFilePath), ex)
         Catch ex As Exception
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E,
@@ -269,7 +269,7 @@ Friend Class FileUtil
             End If
         Catch ex As FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E,
-                                                               Dir(astrFilePath, FileAttribute.Normal),
+                                                               Path.GetFileName(astrFilePath),
                                                                astrFilePath), ex)
         Catch ex As Exception
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E,
@@ -322,7 +322,7 @@ Friend Class FileUtil
             End If
         Catch ex As FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E,
-                           Dir(astrFilePath, FileAttribute.Normal),
+                           Path.GetFileName(astrFilePath),
                            astrFilePath), ex)
         Catch ex As Exception
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E,
@@ -630,7 +630,7 @@ Friend Class FileUtil
                                                                GetDSDataPath(astrFilePath)), ex)
         Catch ex As FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E,
-                                                               Dir(astrFilePath, FileAttribute.Normal),
+                                                               Path.GetFileName(astrFilePath),
                                                                astrFilePath), ex)
         Catch ex As Exception
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E,
@@ -661,7 +661,7 @@ Friend Class FileUtil
             strPath = Directory.GetParent(astrPath).FullName
         Catch ex As FileNotFoundException
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E,
-                                                               Dir(astrPath, FileAttribute.Normal),
+                                                               Path.GetFileName(astrPath),
                                                                astrPath), ex)
         Catch ' No need to handle any other exception.
         End Try

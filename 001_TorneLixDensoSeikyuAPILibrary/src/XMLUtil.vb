@@ -119,7 +119,7 @@ Friend Class XmlUtil
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1009E, "文字列はXMLとして"), ex, True)
 
             ElseIf TypeOf ex Is FileNotFoundException Then
-                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Dir(astrFilePath), astrFilePath), ex)
+                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Path.GetFileName(astrFilePath), astrFilePath), ex)
 
             End If
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, aDataTable.TableName), ex, True)
@@ -151,7 +151,7 @@ Friend Class XmlUtil
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1009E, "文字列はXMLとして"), ex, True)
 
             ElseIf TypeOf ex Is FileNotFoundException Then
-                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Dir(astrFilePath), astrFilePath), ex)
+                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Path.GetFileName(astrFilePath), astrFilePath), ex)
 
             End If
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, aDataSet.DataSetName), ex, True)
@@ -200,7 +200,7 @@ Friend Class XmlUtil
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1009E, "文字列はXMLとして"), ex, True)
 
             ElseIf TypeOf ex Is FileNotFoundException Then
-                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Dir(astrFilePath), astrFilePath), ex)
+                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Path.GetFileName(astrFilePath), astrFilePath), ex)
 
             End If
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, aDataTable.TableName), ex)
@@ -245,7 +245,7 @@ Friend Class XmlUtil
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1009E, "文字列はXMLとして"), ex, True)
 
             ElseIf TypeOf ex Is FileNotFoundException Then
-                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Dir(astrFilePath), astrFilePath), ex)
+                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Path.GetFileName(astrFilePath), astrFilePath), ex)
 
             End If
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, aDataSet.DataSetName), ex)
@@ -507,7 +507,7 @@ Friend Class XmlUtil
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1009E, "文字列はXMLとして"), ex, True)
 
             ElseIf TypeOf ex Is FileNotFoundException Then
-                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Dir(astrFilePath), astrFilePath), ex)
+                Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1010E, Path.GetFileName(astrFilePath), astrFilePath), ex)
 
             End If
             Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1005E, "ファイル"), ex, True)
