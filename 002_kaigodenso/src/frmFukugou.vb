@@ -102,8 +102,7 @@ Public Class frmFukugou
     ' fileFukugou
     '================================================================================
     Private Sub fileFukugou(filePath As String)
-        ' Any exception ends this file without a message to the user; only the END log line
-        ' follows.
+        ' Any exception ends this file; it is logged and shown to the user in an error dialog.
         Try
             MyLogger.Info("[fileFukugou] START")
             'ファイル名の取得
@@ -217,6 +216,7 @@ Public Class frmFukugou
 
         Catch ex As Exception
             ' システムエラーの場合、kcpsファイルが暗号化されていないと判断し、処理終了。
+            ErrDialog.ErrorDialogOpen(ex, "")
         End Try
         MyLogger.Info("[fileFukugou] END")
     End Sub
