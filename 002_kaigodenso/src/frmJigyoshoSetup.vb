@@ -340,6 +340,9 @@ Partial Public Class frmJigyoshoSetup
         txtJigyoshoNum.Text = String.Empty
         '1.dgvUserからを取得
         Dim cm As BindingManagerBase = dgvUser.BindingContext(dgvUser.DataSource, dgvUser.DataMember)
+        If cm.Count = 0 Then
+            Return
+        End If
         Dim drv As DataRowView = cm.Current
 
         '2.現在行より各項目を取得
@@ -669,6 +672,7 @@ Partial Public Class frmJigyoshoSetup
                 End If
             End If
         Catch ex As Exception
+            clsSQLite.Rollback()
             ErrDialog.ErrorDialogOpen(ex, "")
         End Try
         MyLogger.Info("[btnUserRegist_Click] END")
