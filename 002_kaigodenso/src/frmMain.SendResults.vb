@@ -63,6 +63,7 @@ Partial Public Class frmMain
 
             If File.Exists(htmlFilePath) Then
                 Process.Start(htmlFilePath)
+                Return True
             Else
                 MyLogger.Info("[到達確認画面_存在しない] " & htmlFilePath)
             End If
@@ -259,6 +260,8 @@ Partial Public Class frmMain
                     If CBool(decryptionFile(downloadFilePath, totatsuBango, workDir)) Then
                         DirManager.DeleteDirectory(workDir)
                         MyLogger.Info("[workDir削除] " & workDir)
+                    Else
+                        Return False
                     End If
                 ElseIf Path.GetExtension(downloadFileName).Equals(".zip") Then
                     Dim tuuchiDirPath As String = Path.Combine(Directory.GetCurrentDirectory(), "TUUCHI", totatsuBango)
@@ -270,6 +273,8 @@ Partial Public Class frmMain
                 ToolStripStatusLabel1.Text = "点検結果はありませんでした。"
                 MessageBox.Show("点検結果はありませんでした。")
             End If
+        Else
+            Return False
         End If
 
         MyLogger.Info("[API_GetShomeiSoshinTenkenKekka] END")
@@ -286,10 +291,6 @@ Partial Public Class frmMain
         MyLogger.Info("[decryptionFile] STR")
 
         Dim tuuchiDirPath As String = Path.Combine(Directory.GetCurrentDirectory(), "TUUCHI", totatsuBango)
-        If Directory.Exists(tuuchiDirPath) Then
-            DirManager.DeleteDirectory(tuuchiDirPath)
-            MyLogger.Info("[フォルダが存在すれば削除する] " & tuuchiDirPath)
-        End If
 
         Dim workDir2 As String = Path.Combine(workDir, "workDir2")
         safeCreateDirectory(workDir2)
@@ -312,6 +313,11 @@ Partial Public Class frmMain
         Else
             MyLogger.Info("[zipファイルを解凍] " & totatsuBango & ".zip")
             Dim zipFilePath As String = Path.Combine(workDir2, totatsuBango & ".zip")
+            If Directory.Exists(tuuchiDirPath) Then
+                DirManager.DeleteDirectory(tuuchiDirPath)
+                MyLogger.Info("[フォルダが存在すれば削除する] " & tuuchiDirPath)
+            End If
+            safeCreateDirectory(tuuchiDirPath)
             ZipManager.UnZip(zipFilePath, tuuchiDirPath)
             Return True
         End If
@@ -362,6 +368,8 @@ Partial Public Class frmMain
                 ToolStripStatusLabel1.Text = "対象の取消結果はありませんでした。"
                 MyLogger.Info("対象の取消結果はありませんでした。")
             End If
+            MyLogger.Info("[API_GetShomeiSoshinTorikeshiKekka] END")
+            Return True
         End If
 
         MyLogger.Info("[API_GetShomeiSoshinTorikeshiKekka] END")
