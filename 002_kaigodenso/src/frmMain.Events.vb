@@ -368,33 +368,34 @@ Partial Public Class frmMain
         MyLogger.Info("[btnNewSendWait_Click] START")
         Try
 
-            Dim OFD As New OpenFileDialog
-            ' Only the log message differs; InitialDirectory is set to the path either way.
-            If System.IO.Directory.Exists(frmMain.DIRECTORY_PATH) = False Then
-                MyLogger.Info(frmMain.DIRECTORY_PATH & "は存在しないためC:\を使用します")
-            Else
-                MyLogger.Info(frmMain.DIRECTORY_PATH & "を開きます")
-            End If
-            OFD.FileName = ""
-            OFD.InitialDirectory = frmMain.DIRECTORY_PATH
-            OFD.Filter = "CSVファイル(*.csv)|*.csv|すべてのファイル(*.*)|*.*"
-            OFD.FilterIndex = 1
-            OFD.Title = "開くファイルを選択してください"
-            ' RestoreDirectory resets the process's current folder after the dialog, so the last
-            ' folder is kept in DIRECTORY_PATH instead.
-            OFD.RestoreDirectory = True
-            OFD.CheckFileExists = True
-            OFD.CheckPathExists = True
-            OFD.Multiselect = True
-            If OFD.ShowDialog() = DialogResult.OK Then
-                For Each filename As String In OFD.FileNames
-                    dgvSendWaitListAdd(filename)
-                    ' With several files picked, the folder of the last one is what the next
-                    ' dialog opens in.
-                    frmMain.DIRECTORY_PATH = Path.GetDirectoryName(filename)
-                Next
-                dispTab1()
-            End If
+            Using OFD As New OpenFileDialog
+                ' Only the log message differs; InitialDirectory is set to the path either way.
+                If System.IO.Directory.Exists(frmMain.DIRECTORY_PATH) = False Then
+                    MyLogger.Info(frmMain.DIRECTORY_PATH & "は存在しないためC:\を使用します")
+                Else
+                    MyLogger.Info(frmMain.DIRECTORY_PATH & "を開きます")
+                End If
+                OFD.FileName = ""
+                OFD.InitialDirectory = frmMain.DIRECTORY_PATH
+                OFD.Filter = "CSVファイル(*.csv)|*.csv|すべてのファイル(*.*)|*.*"
+                OFD.FilterIndex = 1
+                OFD.Title = "開くファイルを選択してください"
+                ' RestoreDirectory resets the process's current folder after the dialog, so the last
+                ' folder is kept in DIRECTORY_PATH instead.
+                OFD.RestoreDirectory = True
+                OFD.CheckFileExists = True
+                OFD.CheckPathExists = True
+                OFD.Multiselect = True
+                If OFD.ShowDialog() = DialogResult.OK Then
+                    For Each filename As String In OFD.FileNames
+                        dgvSendWaitListAdd(filename)
+                        ' With several files picked, the folder of the last one is what the next
+                        ' dialog opens in.
+                        frmMain.DIRECTORY_PATH = Path.GetDirectoryName(filename)
+                    Next
+                    dispTab1()
+                End If
+            End Using
         Catch expt As Exception
             Call ErrorDialogOpen(expt, "")
         End Try
@@ -471,7 +472,7 @@ Partial Public Class frmMain
         Dim dgv As DataGridView = DirectCast(sender, DataGridView)
 
         ' Every selected row is removed, not only the row whose button was clicked.
-        If dgv.Columns(e.ColumnIndex).Name.Equals("del") Then
+        If e.RowIndex >= 0 AndAlso dgv.Columns(e.ColumnIndex).Name.Equals("del") Then
 
             For Each dgvr In Me.dgvSendWaitList.SelectedRows
                 If Not dgvr.IsNewRow Then
