@@ -47,20 +47,22 @@ Public Class frmNWSetting
             Dim msg As String = String.Empty
 
             Dim retProxyTxt As String = setUserProxySet()
-            ' Only "0" counts as off. The empty string returned when the file is absent also leads
-            ' to the "on" message.
+            ' Only "0" counts as off. The empty string returned when the file is absent shows no
+            ' completion message.
             If retProxyTxt = "0" Then
                 msg = "再読み込みが終了しました。プロキシ認証を行わない設定となっています。"
-            Else
+            ElseIf retProxyTxt <> String.Empty Then
                 msg = "再読み込みが終了しました。プロキシ認証を行う設定となっています。"
             End If
 
             '終了メッセージBOX出力
-            MessageBox.Show(msg,
-                            "情報",
-                            MessageBoxButtons.OK,
-                            MessageBoxIcon.Information,
-                            MessageBoxDefaultButton.Button2)
+            If msg <> String.Empty Then
+                MessageBox.Show(msg,
+                                "情報",
+                                MessageBoxButtons.OK,
+                                MessageBoxIcon.Information,
+                                MessageBoxDefaultButton.Button2)
+            End If
             MyLogger.Info("[ネットワーク設定画面] Proxy設定:" & retProxyTxt & "]")
         Catch ex As Exception
             ErrDialog.ErrorDialogOpen(ex, "")
@@ -154,12 +156,14 @@ Public Class frmNWSetting
         MyLogger.Info("[btnClose_Click] START")
         Try
             ' The file is read again only to log the current setting. If the file is missing, a
-            ' warning box appears before the window closes. An exception skips Close and leaves
-            ' the window open.
+            ' warning box appears before the window closes. An exception is shown in the error
+            ' dialog and the window still closes.
             Dim proxySet As String = setUserProxySet()
             MyLogger.Info("[ネットワーク設定画面 Close] Proxy設定：" & proxySet)
             Me.Close()
         Catch ex As Exception
+            ErrDialog.ErrorDialogOpen(ex, "")
+            Me.Close()
         End Try
         MyLogger.Info("[btnClose_Click] END")
     End Sub
