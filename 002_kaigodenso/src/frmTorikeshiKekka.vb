@@ -44,17 +44,17 @@ Public Class frmTorikeshiKekka
         With dgvTorikeshiKekkaList.Rows(RowIndex)
 
 
-            ' "hh" is the 12-hour hour, so 14:05:09 gives 020509 in this part.
+            ' "HH" is the 24-hour hour, so 14:05:09 gives 140509 in this part.
             .Cells("torikeshi_totatsu_bango").Value =
-                nowTime.ToString("yyyyMMddhhmmss", System.Globalization.DateTimeFormatInfo.InvariantInfo) & "00000"
+                nowTime.ToString("yyyyMMddHHmmss", System.Globalization.DateTimeFormatInfo.InvariantInfo) & "00000"
 
             .Cells("torikeshi_totatsu_bango").ReadOnly = True
 
             .Cells("torikeshi_kekka_flg").Value = True
-            .Cells("torikeshi_kekka").Value = "取得"
+            .Cells("torikeshi_syutokubtn").Value = "取得"
 
             .Cells("file_name").Value =
-                nowTime.ToString("yyyyMMddhhmmss", System.Globalization.DateTimeFormatInfo.InvariantInfo) & "00000.zip"
+                nowTime.ToString("yyyyMMddHHmmss", System.Globalization.DateTimeFormatInfo.InvariantInfo) & "00000.zip"
             .Cells("file_name").ReadOnly = True
 
         End With
@@ -67,7 +67,7 @@ Public Class frmTorikeshiKekka
         Dim rowIndex As Integer = e.RowIndex
 
         ' This event fires for every column, so only the button column saves a file.
-        If senderGrid.Columns(e.ColumnIndex).Name.Equals("torikeshi_syutokubtn") Then
+        If rowIndex >= 0 AndAlso senderGrid.Columns(e.ColumnIndex).Name.Equals("torikeshi_syutokubtn") Then
 
             Me.torikeshiKekka_fileSystem(rowIndex)
 
@@ -127,8 +127,12 @@ Public Class frmTorikeshiKekka
     Private Sub torikeshiKekka_fileSystem(ByVal rowIndex As Integer)
 
         ' The result cell holds the stream placed there by dispShomeiTorikeshiKekkaResult; it is
-        ' read to its end and closed by the Using below.
+        ' read to its end and closed by the Using below, and a new stream over its bytes is put
+        ' back in the cell.
         Dim torikeshiKekka_fileStream As IO.Stream = Me.dgvTorikeshiKekkaList.Rows(rowIndex).Cells("torikeshi_kekka").Value
+        If torikeshiKekka_fileStream Is Nothing Then
+            Return
+        End If
 
         Dim saveFileDialog As New SaveFileDialog()
 
@@ -166,6 +170,8 @@ Public Class frmTorikeshiKekka
 
                 End Using
             End Using
+
+            Me.dgvTorikeshiKekkaList.Rows(rowIndex).Cells("torikeshi_kekka").Value = New System.IO.MemoryStream(fileBinary)
 
             ' False overwrites rather than appends; the dialog has already asked before replacing
             ' a file.
