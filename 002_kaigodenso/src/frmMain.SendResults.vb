@@ -296,9 +296,6 @@ Partial Public Class frmMain
         safeCreateDirectory(workDir2)
         MyLogger.Info("[workDir2フォルダ作成] " & workDir2)
 
-        safeCreateDirectory(tuuchiDirPath)
-        MyLogger.Info("[TuuchiDirPathフォルダ作成] " & tuuchiDirPath)
-
         Dim fileBytes As Byte() = My.Computer.FileSystem.ReadAllBytes(targetFilePath)
         Dim decodeStream As Stream = New MemoryStream(fileBytes)
 
@@ -318,6 +315,7 @@ Partial Public Class frmMain
                 MyLogger.Info("[フォルダが存在すれば削除する] " & tuuchiDirPath)
             End If
             safeCreateDirectory(tuuchiDirPath)
+            MyLogger.Info("[TuuchiDirPathフォルダ作成] " & tuuchiDirPath)
             ZipManager.UnZip(zipFilePath, tuuchiDirPath)
             Return True
         End If
