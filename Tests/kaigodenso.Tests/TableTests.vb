@@ -19,6 +19,8 @@ Public Class TableTests
         Dim second As New m_users With {.UserId = "HD0000000002", .Passwd = "secret"}
         WorkFolder.InTransaction(Sub()
                                      Assert.True(first.regist())
+                                     ' A query in the same transaction sees the write before the commit.
+                                     Assert.True(m_users.checkRegistedUserId("KJ000000000001", db))
                                      Assert.True(second.regist())
                                  End Sub)
 

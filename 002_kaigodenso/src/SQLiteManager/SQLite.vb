@@ -38,9 +38,12 @@ Public Class SQLite
             cmd.Parameters.AddRange(parameters)
 
             Dim dr As SQLiteDataReader = cmd.ExecuteReader
-            da = New SQLiteDataAdapter(strSql, _conn.ConnectionString)
+            dr.Close()
+            cmd.Dispose()
+            da = New SQLiteDataAdapter(strSql, _conn)
             da.SelectCommand.Parameters.AddRange(parameters)
             da.Fill(dt)
+            da.Dispose()
             Return dt
         Catch ex As SQLiteException
             Throw New Exception(ex.Message)
