@@ -217,7 +217,7 @@ Friend Class FileUtil
             '読込終了
             IsReadFile = True
         Catch ex As UnauthorizedAccessException
-            If IsReadFile Then
+            If Not IsReadFile Then
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1002E,
                                                                astrFileName,
                                                                GetDSDataPath(astrFilePath)), ex)
@@ -262,7 +262,7 @@ Friend Class FileUtil
                 Return byteFileRead
             End Using
         Catch ex As UnauthorizedAccessException
-            If IsReadFile Then
+            If Not IsReadFile Then
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1002E,
                                                                astrFileName,
                                                                GetDSDataPath(astrFilePath)), ex)
@@ -309,13 +309,14 @@ Friend Class FileUtil
                 Dim byteFileRead(CType(lngFileLength - 1, Integer)) As Byte
                 Dim decryptor = rijndael.CreateDecryptor()
                 Using cryptoStreamRead As New System.Security.Cryptography.CryptoStream(fileStreamRead, decryptor, System.Security.Cryptography.CryptoStreamMode.Read)
-                    cryptoStreamRead.Read(byteFileRead, 0, byteFileRead.Length)
+                    Dim intReadLength As Integer = cryptoStreamRead.Read(byteFileRead, 0, byteFileRead.Length)
+                    ReDim Preserve byteFileRead(intReadLength - 1)
 
                     Return byteFileRead
                 End Using
             End Using
         Catch ex As UnauthorizedAccessException
-            If IsReadFile Then
+            If Not IsReadFile Then
                 Throw New DataAccessException(MessageDialog.GetErrorMessage(MessageID.S1DSM1002E,
                            astrFileName,
                            GetDSDataPath(astrFilePath)), ex)
